@@ -1,0 +1,15 @@
+''' <summary>
+''' A TextBox that adds nothing beyond the designer component container.
+''' </summary>
+Public Class CustomTextBox
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+    End Sub
+
+End Class
