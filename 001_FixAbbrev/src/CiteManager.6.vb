@@ -468,7 +468,7 @@ Partial Public Class CiteManager
                 End If
             Next
             sFullPath = sFullPath & sName
-            System.Windows.Clipboard.SetText(sFullPath)
+            System.Windows.Forms.Clipboard.SetText(sFullPath)
 
         Catch ex As Exception
             MyLog("Error...CopyPath")

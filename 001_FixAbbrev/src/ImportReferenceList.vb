@@ -10,6 +10,15 @@ Public Class ImportReferenceList
     Public nRefs As Integer
     Public sRefsText(1000) As String
     Private ooMyLog As oMyLog
+    ''' <summary>
+    ''' Writes a line to the activity log; Invoke runs it on the pane's thread, so workers can use it.
+    ''' </summary>
+    Public WriteOnly Property sMyLog() As String
+        Set(ByVal value As String)
+            ooMyLog = AddressOf Globals.ThisAddIn.MyLogSub
+            Me.Invoke(ooMyLog, value)
+        End Set
+    End Property
     Public bPubmedGreen As Boolean = True
     ''' <summary>
     ''' This starts at DateTime.MinValue, so the first wait passes at once.

@@ -36,6 +36,15 @@ Public Class Pubmed
     End Sub
 
     Private ooMyLog As oMyLog
+    ''' <summary>
+    ''' Writes a line to the activity log; Invoke runs it on the pane's thread, so workers can use it.
+    ''' </summary>
+    Public WriteOnly Property sMyLog() As String
+        Set(ByVal value As String)
+            ooMyLog = AddressOf Globals.ThisAddIn.MyLogSub
+            Me.Invoke(ooMyLog, value)
+        End Set
+    End Property
     Private sSearchTerm As String = "doe jd[au]"
     Private sDispMax As String = "3"
     Private sReport As String = "Abstract" 'pubmed xml

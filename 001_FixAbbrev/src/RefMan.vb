@@ -265,7 +265,7 @@ Public Class RefMan
         Next
         ' If no subfolder starting with "Ref" exists, only the study name is copied.
         sRefPath = sRefPath & lblStudyName.Text
-        System.Windows.Clipboard.SetText(sRefPath)
+        System.Windows.Forms.Clipboard.SetText(sRefPath)
     End Sub
 
     Private Sub rtbAUs_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles rtbAUs.KeyDown

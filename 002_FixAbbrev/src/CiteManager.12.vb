@@ -218,7 +218,7 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
             ' heading, and that row's text becomes the moved record's <Head>. If no heading lies
             ' above, the record's heading is left as it was.
             While i >= 0
-                If clbDatabase.GetProperty(i, CheckedListBox.Property.eIsSelectable) = 0 Then
+                If clbDatabase.GetProperty(i, CustomCheckedListBox.DataIndex.HasCode) = 0 Then
                     sHead = clbDatabase.GetText(i)
                     sDB.Item(itemFromIndex) = Regex.Replace(sDB.Item(itemFromIndex), "<Head>.*</Head>", "<Head>" + sHead + "</Head>")
                     Dim sAU12 As String
@@ -299,7 +299,7 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
             ' Every record below the selected heading, up to the next heading row, takes the new
             ' heading text.
             While i <= clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(i, CheckedListBox.Property.eIsSelectable) = 0 Then Exit While
+                If clbDatabase.GetProperty(i, CustomCheckedListBox.DataIndex.HasCode) = 0 Then Exit While
                 sDB.Item(i) = Regex.Replace(sDB.Item(i), "<Head>.*</Head>", "<Head>" + tbEditHeading.Text + "</Head>")
                 i += 1
             End While

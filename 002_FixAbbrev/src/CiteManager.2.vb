@@ -34,7 +34,7 @@ Partial Public Class CiteManager
             For nCount As Integer = 0 To clbDatabase.Items.Count - 1
                 ' Only entries whose nState is exactly 7 are included. If none match, the result
                 ' is an empty string.
-                If clbDatabase.GetProperty(nCount, CustomCheckedListBox.clbProperies.nState) = 7 Then
+                If clbDatabase.GetProperty(nCount, CustomCheckedListBox.DataIndex.HighlightColorIndex) = 7 Then
                     If sTold4Pt = "" Then
                         sTold4Pt = Get4PtData(nCount)
                     Else

@@ -342,7 +342,7 @@ Partial Public Class CiteManager
                 ' Sized cnt + 1 because the PubMed references are 1-based, so index 0 is unused.
                 Dim aString(cnt) As String, iiRef As Integer
                 For iiRef = 1 To cnt
-                    aString(iiRef) = Globals.ThisAddIn.GetPubmedRef(iiRef)
+                    aString(iiRef) = Globals.ThisAddIn.PubmedRefs(iiRef)
                 Next
                 Try
                     ' Multiline lets ^ match at each line start, taking the leading ID of every

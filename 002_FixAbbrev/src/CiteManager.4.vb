@@ -208,7 +208,7 @@ Partial Public Class CiteManager
         Try
             If bInternalSelectionChange Then Exit Sub
 
-            Dim bHeading As Boolean = (clbDatabase.GetProperty(clbDatabase.SelectedIndex, CustomCheckedListBox.eProperty.IsHeading) = 1)
+            Dim bHeading As Boolean = (clbDatabase.GetProperty(clbDatabase.SelectedIndex, CustomCheckedListBox.DataIndex.HasCode) = 1)
             If bHeading = tbEditHeading.Visible Then
                 If tbEditHeading.Visible Then
                     tbEditHeading.Visible = False

@@ -10,11 +10,6 @@ Partial Public Class CiteManager
 #Region "Introduction"
 #End Region
 
-    ''' <summary>
-    ''' Eight-character prefix put in front of the display text of every entry added here. The sort
-    ''' routines move item text with the prefix intact.
-    ''' </summary>
-    Private Const c10000000 As String = ChrW(1) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0)
 
 #Region "Common"
 

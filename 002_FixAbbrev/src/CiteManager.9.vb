@@ -394,7 +394,7 @@ Partial Public Class CiteManager
             Next
             ' Without a Ref folder the clipboard receives only the bare name.
             sSubDirPath += sPDFName
-            System.Windows.Clipboard.SetText(sSubDirPath)
+            System.Windows.Forms.Clipboard.SetText(sSubDirPath)
         Catch ex As Exception
             MyLog("Error...CopyPath")
         End Try

@@ -42,7 +42,17 @@ Public Class CustomCheckedListBox
     Public HeadingsOn As Boolean
     Public IconsOn As Boolean
 
-    Private enc As System.Text.ASCIIEncoding
+    Private enc As New System.Text.ASCIIEncoding
+
+    ''' <summary>
+    ''' The property slots under the names the Cite Manager reads them by.
+    ''' </summary>
+    Public Enum DataIndex As Byte
+        HasCode = pNotHeading
+        IsHighlighted = pPMID
+        HighlightColorIndex = pHighlight
+        StartingMerge = pHeadingCollapse
+    End Enum
 
     Private _rectLast As Rectangle
 

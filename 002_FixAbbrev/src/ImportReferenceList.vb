@@ -16,6 +16,15 @@ Public Class ImportReferenceList
     Public nRefs As Integer
     Public sRefsText(1000) As String
     Private ooMyLog As oMyLog
+    ''' <summary>
+    ''' Writes a line to the activity log; Invoke runs it on the pane's thread, so workers can use it.
+    ''' </summary>
+    Public WriteOnly Property sMyLog() As String
+        Set(ByVal value As String)
+            ooMyLog = AddressOf Globals.ThisAddIn.MyLogSub
+            Me.Invoke(ooMyLog, value)
+        End Set
+    End Property
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Me.DialogResult = DialogResult.OK
         Me.Close()

@@ -15,6 +15,15 @@ Public Class Pubmed
     Delegate Sub oMyLog(ByRef sRef As String)
 
     Dim ooMyLog As oMyLog
+    ''' <summary>
+    ''' Writes a line to the activity log; Invoke runs it on the pane's thread, so workers can use it.
+    ''' </summary>
+    Public WriteOnly Property sMyLog() As String
+        Set(ByVal value As String)
+            ooMyLog = AddressOf Globals.ThisAddIn.MyLogSub
+            Me.Invoke(ooMyLog, value)
+        End Set
+    End Property
     Dim sSearchTerm As String = "doe j[au]"
     Dim sDispMax As String = "3"
     Dim sReport As String = "Abstract"
