@@ -14,7 +14,7 @@ Partial Public Class CiteManager
 
     Public Sub CheckFreeFullText()
         Try
-            oCheckFiles = New CheckFiles(AddressOf ShowFileIcons)
+            oCheckFiles = New CheckFiles(AddressOf CheckPDFFiles)
             ooCompleteCheckingFreePDF = New oCompleteCheckingFreePDF(AddressOf CompleteCheckingFreePDF)
             ooMyLog = New oMyLog(AddressOf MyLog)
             ooCLBSetProperty = New oCLBSetProperty(AddressOf CLBSetProperty)

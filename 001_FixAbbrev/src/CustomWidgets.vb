@@ -27,7 +27,17 @@ Public Class CustomCheckedListBox
   ''' </summary>
   Private Const c10000000 As String = ChrW(1) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0) & ChrW(0)
   Private Const cToMergeColor As Byte = 6
-  Private enc As System.Text.ASCIIEncoding
+  Private enc As New System.Text.ASCIIEncoding
+
+  ''' <summary>
+  ''' The property slots under the names the Cite Manager reads them by.
+  ''' </summary>
+  Public Enum DataIndex As Byte
+    HasCode = pNotHeading
+    IsHighlighted = pPMID
+    HighlightColorIndex = pHighlight
+    StartingMerge = pHeadingCollapse
+  End Enum
   Public HeadingsOn As Boolean
   Public IconsOn As Boolean
 

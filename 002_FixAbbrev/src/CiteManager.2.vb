@@ -128,33 +128,5 @@ Partial Public Class CiteManager
     End Sub
 #End Region
 
-    Private Sub CiteManager_Load(ByVal _
-                                 sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim sSplit() As String
-        Dim sCF As String = My.Settings.CitationFormat.ToString
-        ' The setting is a "/"-separated list, so a format name cannot contain "/".
-        sSplit = Regex.Split(sCF, "/")
-        For Each s As String In sSplit
-            ' The name is the text before the first "{". An entry without "{" adds an empty item.
-            Dim sFormat As String = Regex.Match(s, "(.*?){").Groups(1).Value
-            cmbCitationFormat.Items.Add(sFormat)
-        Next
-        ' Regex.Split always returns at least one element, so index 0 exists.
-        cmbCitationFormat.SelectedIndex = 0
-        sCF = My.Settings.ImportFormat.ToString
-        sSplit = Regex.Split(sCF, "/")
-        For Each s As String In sSplit
-            Dim sFormat As String = Regex.Match(s, "(.*?){").Groups(1).Value
-            cmbImportFormat.Items.Add(sFormat)
-        Next
-        cmbImportFormat.SelectedIndex = 0
-        ebWebReqTimeOut.Text = My.Settings.WebTimeOut
-        tbPDFDLTimeOut.Text = My.Settings.PDFDownloadTimeOut
-        tbPubmedWebString.Text = My.Settings.PubmedWebString
-        MyLog("started..")
-    End Sub
 
-    Private Sub DocumentSelectionInDatabaseToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DocumentSelectionInDatabaseToolStripMenuItem.Click
-        HighlightDoc2DB()
-    End Sub
 End Class

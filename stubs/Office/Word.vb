@@ -38,13 +38,14 @@ Namespace Global.Microsoft.Office.Interop.Word
 
     ''' <summary>The window a document is shown in; task panes are added to it.</summary>
     Public Class Window
-        Public ReadOnly Property Document As Document
-        Public Sub New(ByVal doc As Document)
+        Public ReadOnly Property Document As _Document
+        Public Sub New(ByVal doc As _Document)
             Document = doc
         End Sub
     End Class
 
-    Public Class Document
+    ''' <summary>The document's members; Document is what the host opens.</summary>
+    Public Class _Document
         Friend Text As String = ""
         Friend FieldList As New List(Of Field)
         Public Property TrackRevisions As Boolean
@@ -54,7 +55,7 @@ Namespace Global.Microsoft.Office.Interop.Word
         Public ReadOnly Property ActiveWindow As Window
         Public ReadOnly Property CustomDocumentProperties As New DocumentProperties
 
-        Public Sub New(Optional ByVal sText As String = "")
+        Protected Sub New(ByVal sText As String)
             Text = sText
             Selection = New Selection(Me)
             ActiveWindow = New Window(Me)
@@ -120,8 +121,15 @@ Namespace Global.Microsoft.Office.Interop.Word
         End Sub
     End Class
 
+    Public Class Document
+        Inherits _Document
+        Public Sub New(Optional ByVal sText As String = "")
+            MyBase.New(sText)
+        End Sub
+    End Class
+
     Public Class Field
-        Private ReadOnly oDoc As Document
+        Private ReadOnly oDoc As _Document
         Friend Start As Integer
         Friend CodeText As String = ""
         Friend ResultText As String = ""
@@ -129,7 +137,7 @@ Namespace Global.Microsoft.Office.Interop.Word
         Public Property ShowCodes As Boolean
         Public Property Highlight As WdColorIndex
 
-        Friend Sub New(ByVal doc As Document)
+        Friend Sub New(ByVal doc As _Document)
             oDoc = doc
         End Sub
 
@@ -202,19 +210,19 @@ Namespace Global.Microsoft.Office.Interop.Word
 
     ''' <summary>A span of the document's text, or the code or the result of one field.</summary>
     Public Class Range
-        Friend ReadOnly Document As Document
+        Friend ReadOnly Document As _Document
         Private ReadOnly oField As Field
         Private ReadOnly bCode As Boolean
         Private nStart, nEnd As Integer
         Public ReadOnly Property Font As New Font
 
-        Friend Sub New(ByVal doc As Document, ByVal s As Integer, ByVal e As Integer)
+        Friend Sub New(ByVal doc As _Document, ByVal s As Integer, ByVal e As Integer)
             Document = doc
             nStart = s
             nEnd = e
         End Sub
 
-        Friend Sub New(ByVal doc As Document, ByVal f As Field, ByVal isCode As Boolean)
+        Friend Sub New(ByVal doc As _Document, ByVal f As Field, ByVal isCode As Boolean)
             Document = doc
             oField = f
             bCode = isCode
@@ -298,10 +306,10 @@ Namespace Global.Microsoft.Office.Interop.Word
     End Class
 
     Public Class Selection
-        Private ReadOnly oDoc As Document
+        Private ReadOnly oDoc As _Document
         Private nStart, nEnd As Integer
 
-        Friend Sub New(ByVal doc As Document)
+        Friend Sub New(ByVal doc As _Document)
             oDoc = doc
         End Sub
 
@@ -349,7 +357,7 @@ Namespace Global.Microsoft.Office.Interop.Word
 
         Public ReadOnly Property Find As New Find(Me)
 
-        Friend ReadOnly Property Document As Document
+        Friend ReadOnly Property Document As _Document
             Get
                 Return oDoc
             End Get
@@ -439,7 +447,7 @@ Namespace Global.Microsoft.Office.Interop.Word
             Dim sPattern As String = Regex.Escape(sFind)
             If bWhole Then sPattern = "(?<![\w])" & sPattern & "(?![\w])"
             Dim re As New Regex(sPattern, If(bCase, RegexOptions.None, RegexOptions.IgnoreCase))
-            Dim doc As Document = oSel.Document
+            Dim doc As _Document = oSel.Document
             Dim m As Match = re.Match(doc.Text, Math.Min(If(nReplace = 0, oSel.End, oSel.Start), doc.Text.Length))
             If Not m.Success AndAlso CInt(If(Wrap, Me.Wrap)) = WdFindWrap.wdFindContinue Then m = re.Match(doc.Text)
             If Not m.Success Then Return False
