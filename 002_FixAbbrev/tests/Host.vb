@@ -4,6 +4,8 @@ Imports System.Threading
 Imports Word = Microsoft.Office.Interop.Word
 Imports Microsoft.VisualStudio.Tools.Office
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Friend Module Host
     Private ReadOnly oInvoker As Form = StartUiThread()
     Private oAddIn As ThisAddIn

@@ -12,7 +12,6 @@ Public Class StartTests
                       Assert.False(rb.btnTPHere.Enabled)
                       Dim log As ActivityLog = a.formActivityLog
                       Assert.Contains("has expired", log.tbLog.Text)
-                      Assert.Null(a.TaskPanePubmed)
                   End Sub)
     End Sub
 

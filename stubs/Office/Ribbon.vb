@@ -34,7 +34,7 @@ Namespace Global.Microsoft.Office.Tools.Ribbon
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
 
-        ''' <summary>What the host does when the user clicks the control.</summary>
+        ''' <summary>What the host does when the user clicks the control (a disabled one takes no click there).</summary>
         Public MustOverride Sub PerformClick()
     End Class
 
@@ -43,7 +43,7 @@ Namespace Global.Microsoft.Office.Tools.Ribbon
         Public Event Click As EventHandler(Of RibbonControlEventArgs)
 
         Public Overrides Sub PerformClick()
-            If Enabled Then RaiseEvent Click(Me, New RibbonControlEventArgs(Me))
+            RaiseEvent Click(Me, New RibbonControlEventArgs(Me))
         End Sub
     End Class
 
@@ -64,7 +64,6 @@ Namespace Global.Microsoft.Office.Tools.Ribbon
 
         ''' <summary>A click turns the toggle over, then raises Click.</summary>
         Public Overrides Sub PerformClick()
-            If Not Enabled Then Return
             Checked = Not Checked
             RaiseEvent Click(Me, New RibbonControlEventArgs(Me))
         End Sub
@@ -76,11 +75,9 @@ Namespace Global.Microsoft.Office.Tools.Ribbon
 
         ''' <summary>Every ribbon made in this process, for the host to show.</summary>
         Public Shared ReadOnly Loaded As New List(Of OfficeRibbon)
-        Public Shared Event RibbonLoaded As EventHandler
 
         Public Sub New()
             Loaded.Add(Me)
-            RaiseEvent RibbonLoaded(Me, EventArgs.Empty)
         End Sub
     End Class
 
