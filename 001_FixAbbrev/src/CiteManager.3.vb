@@ -54,7 +54,7 @@ Partial Public Class CiteManager
         Return sRef
     End Function
 
-    Private Sub sRef_changed(ByVal sRef As String, ByVal e As EventArgs)
+    Private Sub sRef_changed(ByVal sRef As String, ByVal e As EventArgs) Handles Me.sRefChanged
         Dim nIndex As Integer = clbDatabase.SelectedIndex
         If nIndex > -1 Then
             ModifyCurrentRef(sRef, nIndex)

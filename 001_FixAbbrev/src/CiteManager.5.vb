@@ -244,7 +244,7 @@ Partial Public Class CiteManager
             MyLog("Error...CheckPDFFiles")
         End Try
     End Sub
-    Sub IconsOff()
+    Sub IconsOff() Handles tsbRemoveIcons.Click
         Try
             For n = 0 To clbDatabase.Items.Count - 1
                 Try

@@ -5,6 +5,45 @@ Imports System.Text.RegularExpressions
 ' The Cite Manager members that both parts compile: part 001 has the members beside them but not these.
 Partial Public Class CiteManager
 
+    ''' <summary>
+    ''' Highlights every place in the document that holds the selected text, in the colour that
+    ''' tglColor picks.
+    ''' </summary>
+    Private Sub btnHighlight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHighlight.Click
+        Try
+            Dim app As Word.Application = Globals.ThisAddIn.Application
+            If IsNothing(app.ActiveDocument) Then Exit Sub
+            Dim sFind As String = Trim(app.Selection.Text)
+            If sFind = "" Then Exit Sub
+            app.Selection.HomeKey(Unit:=6)
+            With app.Selection.Find
+                .ClearFormatting()
+                .Text = sFind
+                .Forward = True
+                .Wrap = Word.WdFindWrap.wdFindStop
+                .MatchCase = True
+                .MatchWholeWord = True
+            End With
+            While app.Selection.Find.Execute()
+                app.Selection.Range.HighlightColorIndex = clrHighlight
+            End While
+        Catch ex As Exception
+            MyLog("Error...btnHighlight_Click")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Removes every highlight from the document's text.
+    ''' </summary>
+    Private Sub btnRemoveHighlight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveHighlight.Click
+        Try
+            If IsNothing(Globals.ThisAddIn.Application.ActiveDocument) Then Exit Sub
+            Globals.ThisAddIn.Application.ActiveDocument.Range().HighlightColorIndex = Word.WdColorIndex.wdNoHighlight
+        Catch ex As Exception
+            MyLog("Error...btnRemoveHighlight_Click")
+        End Try
+    End Sub
+
     Private Sub CiteManager_Load(ByVal _
                                  sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim sSplit() As String

@@ -62,7 +62,7 @@ Partial Public Class CiteManager
         Get4PtData = Get4PtData & "<T>" & "[" & sYr & " " & Regex.Match(sDB(nIndex), "<AU1>(.*)</AU1>").Groups(1).Value & "] " & Regex.Match(sDB(nIndex), "<TI>(.*)</TI>").Groups(1).Value & "</T>"
     End Function
     ' This should be the only code that changes the sRef... and doesn't call internalchange nor bhaschanged!
-    Private Sub sRef_changed(ByVal sRef As String, ByVal e As System.EventArgs)
+    Private Sub sRef_changed(ByVal sRef As String, ByVal e As System.EventArgs) Handles Me.sRefChanged
         Dim nIndex As Integer = clbDatabase.SelectedIndex
         ' With no selected entry (-1), the change is dropped.
         If nIndex > -1 Then

@@ -161,7 +161,7 @@ Partial Public Class CiteManager
         End Try
     End Sub
 
-    Public Sub IconsOff()
+    Public Sub IconsOff() Handles tsbRemoveIcons.Click
         Try
             Dim i, j As Integer
             For i = 0 To clbDatabase.Items.Count - 1

@@ -22,6 +22,7 @@ Namespace Global.Microsoft.Office.Interop.Word
     End Enum
 
     Public Enum WdFindWrap
+        wdFindStop = 0
         wdFindContinue = 1
     End Enum
 
@@ -48,6 +49,8 @@ Namespace Global.Microsoft.Office.Interop.Word
     Public Class _Document
         Friend Text As String = ""
         Friend FieldList As New List(Of Field)
+        ''' <summary>The highlight of each character of the text.</summary>
+        Public ReadOnly Highlights As New List(Of WdColorIndex)
         Public Property TrackRevisions As Boolean
         Public Property Path As String = ""
         Public Property Name As String = ""
@@ -57,6 +60,7 @@ Namespace Global.Microsoft.Office.Interop.Word
 
         Protected Sub New(ByVal sText As String)
             Text = sText
+            Highlights.AddRange(New WdColorIndex(sText.Length - 1) {})
             Selection = New Selection(Me)
             ActiveWindow = New Window(Me)
         End Sub
@@ -81,6 +85,8 @@ Namespace Global.Microsoft.Office.Interop.Word
             Dim nEnd As Integer = nStart + nLength
             Dim nDelta As Integer = sNew.Length - nLength
             Text = Text.Substring(0, nStart) & sNew & Text.Substring(nEnd)
+            Highlights.RemoveRange(nStart, nLength)
+            Highlights.InsertRange(nStart, New WdColorIndex(sNew.Length - 1) {})
             For Each f As Field In FieldList.ToArray()
                 If f.Start <= nStart AndAlso nEnd <= f.Finish AndAlso Not (nLength > 0 AndAlso f.Start = nStart AndAlso f.Finish = nStart) Then
                     f.ResultText = f.ResultText.Substring(0, nStart - f.Start) & sNew & f.ResultText.Substring(nEnd - f.Start)
@@ -99,6 +105,7 @@ Namespace Global.Microsoft.Office.Interop.Word
                 If g.Start >= nStart Then g.Start += sResult.Length
             Next
             Text = Text.Insert(nStart, sResult)
+            Highlights.InsertRange(nStart, New WdColorIndex(sResult.Length - 1) {})
             f.ResultText = sResult
             FieldList.Add(f)
             FieldList.Sort(Function(a, b) a.Start.CompareTo(b.Start))
@@ -110,6 +117,7 @@ Namespace Global.Microsoft.Office.Interop.Word
             If Not FieldList.Remove(f) Then Return
             Dim nLength As Integer = f.ResultText.Length
             Text = Text.Remove(f.Start, nLength)
+            Highlights.RemoveRange(f.Start, nLength)
             For Each g As Field In FieldList
                 If g.Start > f.Start OrElse (g.Start = f.Start AndAlso nLength > 0) Then g.Start -= nLength
             Next
@@ -284,6 +292,9 @@ Namespace Global.Microsoft.Office.Interop.Word
             Set(ByVal value As WdColorIndex)
                 For Each f As Field In Fields
                     f.Highlight = value
+                Next
+                For i As Integer = Start To [End] - 1
+                    Document.Highlights(i) = value
                 Next
                 Document.NotifyChanged()
             End Set
