@@ -12,13 +12,17 @@ Friend Module Host
     Friend ReadOnly App As New Word.Application
     Friend sExpiryAnswered As String
 
-    ''' <summary>The thread's code touches no field of this module, whose initializer waits for it.</summary>
+    ''' <summary>The host's window, whose pane area shows the visible panes. The thread's code touches no
+    ''' field of this module, whose initializer waits for it.</summary>
     Private Function StartUiThread() As Form
         Dim ready As New ManualResetEvent(False)
         Dim f As Form = Nothing
         Dim t As New Thread(Sub()
-                                f = New Form
-                                Dim h As IntPtr = f.Handle
+                                f = New Form With {.Text = "host", .Size = New System.Drawing.Size(900, 600)}
+                                Dim pnlPanes As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
+                                f.Controls.Add(pnlPanes)
+                                Microsoft.Office.Tools.CustomTaskPaneCollection.HostPaneArea = pnlPanes
+                                f.Show()
                                 ready.Set()
                                 Application.Run()
                             End Sub)
@@ -94,5 +98,30 @@ Friend Module Host
         Dim a As ThisAddIn = Started()
         OnUi(Sub() a.TaskPanesThisWindow())
         Return a
+    End Function
+    Friend Const sRefDoe As String = "<MedCite><AU1>Doe</AU1><YR>2009</YR><AUS><AU>Doe, J.</AU></AUS><TI>Title testing.</TI><JN>Journal Name</JN><PG>123-4</PG><PMID>12345667</PMID><VO>22</VO><Notes></Notes><Head>Other</Head></MedCite>"
+    Friend Const sRefRoe As String = "<MedCite><AU1>Roe</AU1><YR>2001</YR><AUS><AU>Roe, A.</AU></AUS><TI>Another study.</TI><JN>Other Journal</JN><PG>5-9</PG><PMID>11111111</PMID><VO>3</VO><Notes></Notes><Head>Other</Head></MedCite>"
+
+    Friend ReadOnly Property Settings As Global.FixAbbrev.MySettings
+        Get
+            Return Global.FixAbbrev.My.MySettingsProperty.Settings
+        End Get
+    End Property
+
+    ''' <summary>A new document (fields written {{code||result}}) made the active one, saved as sName in a
+    ''' new folder when sName is given, and the Cite Manager pane of fresh panes shown.</summary>
+    Friend Function CiteManagerOn(ByVal sText As String, Optional ByVal sName As String = "") As CiteManager
+        Dim doc As Word.Document = Word.Document.FromText(sText)
+        If sName <> "" Then
+            doc.Path = IO.Path.Combine(IO.Path.GetTempPath(), "fixabbrev-" & Guid.NewGuid.ToString("N"))
+            IO.Directory.CreateDirectory(doc.Path)
+            doc.Name = sName
+        End If
+        App.ActiveDocument = doc
+        Dim a As ThisAddIn = WithPanes()
+        Return OnUi(Function()
+                        a.TaskPaneCiteManager.Visible = True
+                        Return CType(a.TaskPaneCiteManager.Control, CiteManager)
+                    End Function)
     End Function
 End Module

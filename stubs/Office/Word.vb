@@ -80,7 +80,7 @@ Namespace Global.Microsoft.Office.Interop.Word
 
         ''' <summary>Puts sNew in place of the text from nStart, nLength long; a field whose result holds that
         ''' span takes the change, a field inside it goes, the fields after it move.</summary>
-        Friend Sub ReplaceSpan(ByVal nStart As Integer, ByVal nLength As Integer, ByVal sNew As String)
+        Friend Sub ReplaceSpan(ByVal nStart As Integer, ByVal nLength As Integer, ByVal sNew As String, Optional ByVal oTarget As Field = Nothing)
             If sNew Is Nothing Then sNew = ""
             Dim nEnd As Integer = nStart + nLength
             Dim nDelta As Integer = sNew.Length - nLength
@@ -88,7 +88,7 @@ Namespace Global.Microsoft.Office.Interop.Word
             Highlights.RemoveRange(nStart, nLength)
             Highlights.InsertRange(nStart, New WdColorIndex(sNew.Length - 1) {})
             For Each f As Field In FieldList.ToArray()
-                If f.Start <= nStart AndAlso nEnd <= f.Finish AndAlso Not (nLength > 0 AndAlso f.Start = nStart AndAlso f.Finish = nStart) Then
+                If f Is oTarget OrElse (f.Start <= nStart AndAlso nEnd <= f.Finish AndAlso (nLength > 0 OrElse (f.Start < nStart AndAlso nStart < f.Finish))) Then
                     f.ResultText = f.ResultText.Substring(0, nStart - f.Start) & sNew & f.ResultText.Substring(nEnd - f.Start)
                 ElseIf nLength > 0 AndAlso nStart <= f.Start AndAlso f.Finish <= nEnd Then
                     FieldList.Remove(f)
@@ -134,6 +134,19 @@ Namespace Global.Microsoft.Office.Interop.Word
         Public Sub New(Optional ByVal sText As String = "")
             MyBase.New(sText)
         End Sub
+
+        ''' <summary>A document from text in which each field is written {{code||result}}.</summary>
+        Public Shared Function FromText(ByVal sText As String) As Document
+            Dim doc As New Document("")
+            Dim nLast As Integer = 0
+            For Each m As Match In Regex.Matches(sText, "\{\{(.*?)\|\|(.*?)\}\}", RegexOptions.Singleline)
+                doc.ReplaceSpan(doc.Text.Length, 0, sText.Substring(nLast, m.Index - nLast))
+                doc.AddField(doc.Text.Length, m.Groups(1).Value, m.Groups(2).Value)
+                nLast = m.Index + m.Length
+            Next
+            doc.ReplaceSpan(doc.Text.Length, 0, sText.Substring(nLast))
+            Return doc
+        End Function
     End Class
 
     Public Class Field
@@ -265,7 +278,7 @@ Namespace Global.Microsoft.Office.Interop.Word
                     oField.CodeText = value
                     Document.NotifyChanged()
                 ElseIf oField IsNot Nothing Then
-                    Document.ReplaceSpan(oField.Start, oField.ResultText.Length, value)
+                    Document.ReplaceSpan(oField.Start, oField.ResultText.Length, value, oField)
                 Else
                     Document.ReplaceSpan(Start, [End] - Start, value)
                     nEnd = nStart + value.Length

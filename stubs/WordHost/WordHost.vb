@@ -4,7 +4,6 @@
 '   mono WordHost.exe <add-in DLL> <document file>
 Imports System.IO
 Imports System.Reflection
-Imports System.Text.RegularExpressions
 Imports Microsoft.Office.Interop.Word
 Imports Microsoft.Office.Tools.Ribbon
 Imports Microsoft.VisualStudio.Tools.Office
@@ -47,25 +46,11 @@ Public Module WordHost
         System.Windows.Forms.Application.Run(frm)
     End Sub
 
-    ''' <summary>The document's text, each {{code||result}} made a field there.</summary>
+    ''' <summary>The document file's text, each {{code||result}} made a field there.</summary>
     Private Function Open(ByVal sFile As String) As Document
-        Dim doc As New Document("") With {.Path = Path.GetDirectoryName(sFile), .Name = Path.GetFileName(sFile)}
-        Dim sText As String = File.ReadAllText(sFile).Replace(vbCrLf, vbCr).Replace(vbLf, vbCr)
-        Dim nLast As Integer = 0
-        For Each m As Match In Regex.Matches(sText, "\{\{(.*?)\|\|(.*?)\}\}", RegexOptions.Singleline)
-            Dim r As Range = doc.Range()
-            r.Start = r.End
-            r.Text = sText.Substring(nLast, m.Index - nLast)
-            r = doc.Range()
-            r.Start = r.End
-            Dim f As Field = doc.Fields.Add(r)
-            f.Code.Text = m.Groups(1).Value
-            f.Result.Text = m.Groups(2).Value
-            nLast = m.Index + m.Length
-        Next
-        Dim rEnd As Range = doc.Range()
-        rEnd.Start = rEnd.End
-        rEnd.Text = sText.Substring(nLast)
+        Dim doc As Document = Document.FromText(File.ReadAllText(sFile).Replace(vbCrLf, vbCr).Replace(vbLf, vbCr))
+        doc.Path = Path.GetDirectoryName(sFile)
+        doc.Name = Path.GetFileName(sFile)
         Return doc
     End Function
 
