@@ -29,6 +29,11 @@ Public Class CustomCheckedListBox
   Private Const cToMergeColor As Byte = 6
   Private enc As New System.Text.ASCIIEncoding
 
+  Public Sub New()
+    MyBase.New()
+    InitializeComponent()
+  End Sub
+
   ''' <summary>
   ''' The property slots under the names the Cite Manager reads them by.
   ''' </summary>

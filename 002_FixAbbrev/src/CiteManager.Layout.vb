@@ -435,6 +435,8 @@ Partial Class CiteManager
         Me.clbDatabase.Dock = System.Windows.Forms.DockStyle.Fill
         Me.clbDatabase.AllowDrop = True
         Me.clbDatabase.ContextMenuStrip = Me.CLBdatabaseMenu
+        Me.clbDatabase.HeadingFont = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Bold)
+        Me.clbDatabase.CollapsedHeadingFont = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Italic)
 
         'tbTools
         Me.tbTools.Controls.Add(Me.Panel4)
@@ -490,6 +492,8 @@ Partial Class CiteManager
         Me.Label7.Text = "Resource files"
         Me.Label7.AutoSize = True
         Me.lbResources.Name = "lbResources"
+        Me.lbResources.HeadingFont = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Bold)
+        Me.lbResources.FolderFont = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Italic)
         Me.lbResources.Dock = System.Windows.Forms.DockStyle.Fill
 
         'tbOptions

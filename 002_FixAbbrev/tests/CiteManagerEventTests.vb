@@ -96,15 +96,67 @@ Public Class CiteManagerEventTests
                   End Sub)
     End Sub
 
+    Private Const sTwoCitations As String = "One {{ ADDIN FS.CITE <FSCite>" & Host.sRefRoe & "</FSCite>||(x)}} two {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & Host.sRefRoe & "</FSCite>||(y)}}." & vbCr & "{{ ADDIN FS.REFLIST ||}}"
+
     <Fact>
-    Public Sub SortByAuthor()
-        Dim cm As CiteManager = Host.CiteManagerOn("text")
+    Public Sub UpdateNumbersCitationsAndBuildsReferenceList()
+        Dim cm As CiteManager = Host.CiteManagerOn(sTwoCitations)
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      cm.tsbUpdate.PerformClick()
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      Assert.Equal("1", doc.Fields(1).Result.Text)
+                      Assert.Equal("1,2", doc.Fields(2).Result.Text)
+                      Assert.Matches("1\.\tRoe A\. Another study\. Other Journal\. 2001;3:5-9\.\r2\.\tDoe J\. Title testing\.", doc.Fields(3).Result.Text)
+                      Assert.Equal("2-[2009 Doe] Title testing.", cm.clbDatabase.GetText(0))
+                      Assert.Equal("1-[2001 Roe] Another study.", cm.clbDatabase.GetText(1))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SortByAuthorAndByIndex()
+        Dim cm As CiteManager = Host.CiteManagerOn(sTwoCitations)
         Host.OnUi(Sub()
                       cm.AddRef2DBList(Host.sRefRoe)
                       cm.AddRef2DBList(Host.sRefDoe)
+                      cm.tsbUpdate.PerformClick()
                       cm.tsbSortAuthor.PerformClick()
                       Assert.Contains("Doe", cm.clbDatabase.GetText(0))
                       Assert.Contains("<AU1>Doe</AU1>", cm.sDB(0))
+                      cm.tsbSortIndex.PerformClick()
+                      Assert.StartsWith("1-[2001 Roe]", cm.clbDatabase.GetText(0))
+                      Assert.Contains("<AU1>Roe</AU1>", cm.sDB(0))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HeadingRowOpensItsEditorAndDragComesBackAfterTheTimer()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.tsbHeadings.PerformClick()
+                      Assert.Equal(2, cm.clbDatabase.Items.Count)
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(0, CustomCheckedListBox.DataIndex.HasCode))
+                      cm.clbDatabase.SelectedIndex = 0
+                      Assert.True(cm.tbEditHeading.Visible)
+                      Assert.Equal(32, cm.tlpCLB.RowStyles(2).Height)
+                      Assert.True(cm.TimerReEnableDragDrop.Enabled)
+                  End Sub)
+        Threading.Thread.Sleep(1000)
+        Host.OnUi(Sub() Assert.False(cm.TimerReEnableDragDrop.Enabled))
+        Assert.Empty(Host.UiErrors)
+    End Sub
+
+    <Fact>
+    Public Sub RemoveIconsClearsThePdfAndPmidFlags()
+        Dim cm As CiteManager = Host.CiteManagerOn("text", "paper.docx")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.tsbCheckPdfFiles.PerformClick()
+                      Assert.Equal(1, cm.clbDatabase.GetProperty(0, CustomCheckedListBox.DataIndex.IsHighlighted))
+                      cm.tsbRemoveIcons.PerformClick()
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(0, CustomCheckedListBox.DataIndex.IsHighlighted))
                   End Sub)
     End Sub
 

@@ -1,6 +1,7 @@
 ' Test helper, compiled into both parts' tests: one UI thread for the add-in, as Word has, the host's
 ' calls made on it once per process, and the expiry message answered as a user would.
 Imports System.Threading
+Imports System.Collections.Generic
 Imports Word = Microsoft.Office.Interop.Word
 Imports Microsoft.VisualStudio.Tools.Office
 
@@ -8,6 +9,8 @@ Imports Microsoft.VisualStudio.Tools.Office
 
 Friend Module Host
     Private ReadOnly oInvoker As Form = StartUiThread()
+    ''' <summary>What the add-in's event handlers threw on the UI thread; the host goes on, as Word does.</summary>
+    Friend ReadOnly UiErrors As New List(Of Exception)
     Private oAddIn As ThisAddIn
     Friend ReadOnly App As New Word.Application
     Friend sExpiryAnswered As String
@@ -15,6 +18,8 @@ Friend Module Host
     ''' <summary>The host's window, whose pane area shows the visible panes. The thread's code touches no
     ''' field of this module, whose initializer waits for it.</summary>
     Private Function StartUiThread() As Form
+        ' Each run starts from the settings' defaults: user settings go to a folder of its own.
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", IO.Path.Combine(IO.Path.GetTempPath(), "fixabbrev-settings-" & Guid.NewGuid.ToString("N")))
         Dim ready As New ManualResetEvent(False)
         Dim f As Form = Nothing
         Dim t As New Thread(Sub()
@@ -22,6 +27,7 @@ Friend Module Host
                                 Dim pnlPanes As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
                                 f.Controls.Add(pnlPanes)
                                 Microsoft.Office.Tools.CustomTaskPaneCollection.HostPaneArea = pnlPanes
+                                AddHandler Application.ThreadException, Sub(sender, e) UiErrors.Add(e.Exception)
                                 f.Show()
                                 ready.Set()
                                 Application.Run()
@@ -77,7 +83,7 @@ Friend Module Host
     Friend Function Started() As ThisAddIn
         SyncLock App
             If oAddIn Is Nothing Then
-                App.ActiveDocument = New Word.Document("")
+                If App.ActiveDocument Is Nothing Then App.ActiveDocument = New Word.Document("")
                 Microsoft.Office.Tools.AddIn.HostApplication = App
                 AnswerNextDialog("OK")
                 oAddIn = OnUi(Function()

@@ -232,7 +232,7 @@ Namespace Global.Microsoft.Office.Interop.Word
     ''' <summary>A span of the document's text, or the code or the result of one field.</summary>
     Public Class Range
         Friend ReadOnly Document As _Document
-        Private ReadOnly oField As Field
+        Private oField As Field
         Private ReadOnly bCode As Boolean
         Private nStart, nEnd As Integer
         Public ReadOnly Property Font As New Font
@@ -293,8 +293,9 @@ Namespace Global.Microsoft.Office.Interop.Word
                     If Not bCode Then list.Add(oField)
                 Else
                     Dim s As Integer = Start, e As Integer = [End]
+                    ' A field is in the range when its start is; a collapsed range is in the field round it.
                     For Each f As Field In Document.FieldList
-                        If (s <= f.Start AndAlso f.Finish <= e AndAlso (e > s OrElse f.Start = f.Finish)) OrElse (f.Start <= s AndAlso e <= f.Finish AndAlso f.Finish > f.Start AndAlso (s < f.Finish OrElse e > s)) Then list.Add(f)
+                        If If(e > s, s <= f.Start AndAlso (f.Start < e OrElse f.Finish = e), f.Start <= s AndAlso s <= f.Finish) Then list.Add(f)
                     Next
                 End If
                 Return New Fields(Me, list)
@@ -313,12 +314,19 @@ Namespace Global.Microsoft.Office.Interop.Word
             End Set
         End Property
 
+        ''' <summary>From a field's result, the first character moved over is the field's end mark.</summary>
         Public Function MoveEnd(Optional ByVal Unit As Object = Nothing, Optional ByVal Count As Object = Nothing) As Integer
             Dim nOld As Integer = [End]
+            Dim nCount As Integer = CInt(If(Count, 1))
+            If oField IsNot Nothing AndAlso Not bCode Then
+                nStart = oField.Start
+                oField = Nothing
+                nCount -= 1
+            End If
             If CInt(If(Unit, WdUnits.wdCharacter)) = WdUnits.wdStory Then
                 nEnd = Document.Text.Length
             Else
-                nEnd = Math.Max(nStart, Math.Min(nOld + CInt(If(Count, 1)), Document.Text.Length))
+                nEnd = Math.Max(nStart, Math.Min(nOld + nCount, Document.Text.Length))
             End If
             Return nEnd - nOld
         End Function
