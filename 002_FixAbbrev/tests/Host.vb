@@ -19,6 +19,9 @@ Friend Module Host
     ''' field of this module, whose initializer waits for it.</summary>
     Private Function StartUiThread() As Form
         ' Each run starts from the settings' defaults: user settings go to a folder of its own.
+        ' Windows frees a web connection when its response is read to the end; Mono only when it is closed,
+        ' which the add-in leaves to the collector: as in the host example, more connections per host.
+        System.Net.ServicePointManager.DefaultConnectionLimit = 1000
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", IO.Path.Combine(IO.Path.GetTempPath(), "fixabbrev-settings-" & Guid.NewGuid.ToString("N")))
         Dim ready As New ManualResetEvent(False)
         Dim f As Form = Nothing
@@ -128,6 +131,31 @@ Friend Module Host
         Return OnUi(Function()
                         a.TaskPaneCiteManager.Visible = True
                         Return CType(a.TaskPaneCiteManager.Control, CiteManager)
+                    End Function)
+    End Function
+
+    Private oPubmedSite As PubmedSite
+
+    ''' <summary>The PubMed stand-in on a free loopback port, once per process, with http_proxy pointing
+    ''' this process's web requests at it.</summary>
+    Friend Function PubmedSite() As PubmedSite
+        SyncLock App
+            If oPubmedSite Is Nothing Then
+                oPubmedSite = New PubmedSite(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "records.txt"))
+                Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & oPubmedSite.Start(0))
+            End If
+            Return oPubmedSite
+        End SyncLock
+    End Function
+
+    ''' <summary>Fresh panes on a new document, the Pubmed pane shown, the PubMed stand-in running.</summary>
+    Friend Function PubmedOn(ByVal sText As String) As Pubmed
+        PubmedSite()
+        App.ActiveDocument = Word.Document.FromText(sText)
+        Dim a As ThisAddIn = WithPanes()
+        Return OnUi(Function()
+                        a.TaskPanePubmed.Visible = True
+                        Return CType(a.TaskPanePubmed.Control, Pubmed)
                     End Function)
     End Function
 End Module

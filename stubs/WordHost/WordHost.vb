@@ -21,6 +21,9 @@ Public Module WordHost
             Console.Error.WriteLine("usage: WordHost <add-in DLL> <document file>")
             Environment.Exit(2)
         End If
+        ' Windows frees a web connection when its response is read to the end; Mono only when it is
+        ' closed, which the add-in leaves to the collector: more connections per host stand in for that.
+        System.Net.ServicePointManager.DefaultConnectionLimit = 1000
         Dim frm As New Form With {.Text = "Word host - " & Path.GetFileName(args(1)), .Size = New Size(1100, 700)}
         Dim pnlPanes As New FlowLayoutPanel With {.Dock = DockStyle.Right, .AutoSize = True, .WrapContents = False}
         frm.Controls.AddRange(New Control() {rtbDocument, pnlPanes, flpRibbon})

@@ -1,0 +1,70 @@
+' The Pubmed pane's jobs against the PubMed stand-in, behind the expiry check.
+Imports Word = Microsoft.Office.Interop.Word
+
+Public Class PubmedTests
+
+    <Fact>
+    Public Sub SearchShowsCountAndRecordsAndKeepsThem()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.OnUi(Sub()
+                      pm.tbDispMax.Text = "10"
+                      pm.tbSearchTerm.Text = "doe j[au]"
+                      pm.tsbHere.PerformClick()
+                      Assert.StartsWith("found: 4", pm.rtbOutput.Text)
+                      Assert.Contains("Title testing.", pm.rtbOutput.Text)
+                      Assert.Equal(4, pm.nRefs)
+                      Assert.StartsWith("<MedCite><AU1>Doe</AU1><YR>2009</YR><AUS><AU>Doe, J.</AU><AU>Smith, A. B.</AU></AUS><TI>Title testing.</TI>", pm.sRefs(1))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TermsSplitByBarAreSearchedEach()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.OnUi(Sub()
+                      pm.tbSearchTerm.Text = "11111111[PMID]|55555555[PMID]"
+                      pm.tsbHere.PerformClick()
+                      Assert.StartsWith("found: 2", pm.rtbOutput.Text)
+                      Assert.Contains("Another study.", pm.rtbOutput.Text)
+                      Assert.Contains("Sleep and memory in students.", pm.rtbOutput.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ClipboardAndSelectionAreSearched()
+        Dim pm As Pubmed = Host.PubmedOn("See 2005[PDAT] AND heart j[journal] here.")
+        Host.OnUi(Sub()
+                      Clipboard.SetText("22222222[PMID]")
+                      pm.tsbClipboard.PerformClick()
+                      Assert.Equal("22222222[PMID]", pm.tbSearchTerm.Text)
+                      Assert.StartsWith("found: 1", pm.rtbOutput.Text)
+                      Dim sel As Word.Selection = Host.App.Selection
+                      sel.Start = 4
+                      sel.End = 36
+                      pm.tsbSelection.PerformClick()
+                      Assert.StartsWith("found: 2", pm.rtbOutput.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ResultsGoToTheDocumentsEnd()
+        Dim pm As Pubmed = Host.PubmedOn("Start.")
+        Host.OnUi(Sub()
+                      pm.tbSearchTerm.Text = "99999999[PMID]"
+                      pm.tsbDocument.PerformClick()
+                      Dim sText As String = Host.App.ActiveDocument.Range().Text
+                      Assert.StartsWith("Start.", sText)
+                      Assert.Contains("Walking and mood", sText)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TermMatchingNothingFindsNone()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.OnUi(Sub()
+                      pm.tbSearchTerm.Text = "nobody x[au]"
+                      pm.tsbHere.PerformClick()
+                      Assert.StartsWith("found: 0", pm.rtbOutput.Text)
+                  End Sub)
+    End Sub
+
+End Class
