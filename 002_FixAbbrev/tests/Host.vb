@@ -87,6 +87,10 @@ Friend Module Host
         SyncLock App
             If oAddIn Is Nothing Then
                 If App.ActiveDocument Is Nothing Then App.ActiveDocument = New Word.Document("")
+                ' Mono's settings store blanks a setting never read when another is saved: read them all first.
+                For Each p As Configuration.SettingsProperty In Settings.Properties
+                    Dim v As Object = Settings(p.Name)
+                Next
                 Microsoft.Office.Tools.AddIn.HostApplication = App
                 AnswerNextDialog("OK")
                 oAddIn = OnUi(Function()

@@ -38,6 +38,13 @@ Public Module WordHost
         Dim addIn As IOfficeEntryPoint = Nothing
         For Each t As Type In Assembly.LoadFrom(Path.GetFullPath(args(0))).GetTypes()
             If GetType(IOfficeEntryPoint).IsAssignableFrom(t) AndAlso Not t.IsAbstract Then addIn = CType(Activator.CreateInstance(t), IOfficeEntryPoint)
+            ' Mono's settings store blanks a setting never read when another is saved: read them all first.
+            If GetType(System.Configuration.ApplicationSettingsBase).IsAssignableFrom(t) Then
+                Dim settings As System.Configuration.ApplicationSettingsBase = t.GetProperty("Default").GetValue(Nothing)
+                For Each p As System.Configuration.SettingsProperty In settings.Properties
+                    Dim v As Object = settings(p.Name)
+                Next
+            End If
         Next
         addIn.Initialize()
         addIn.InitializeDataBindings()
