@@ -236,15 +236,12 @@ Partial Public Class CiteManager
 
 
             ' Property 4 ends as 2 after a download, 3 when the file already existed and 4 when
-            ' nothing was found; 1 is set while the search runs. After 1 or 2 is recorded the
-            ' status is reset to 0.
+            ' nothing was found; 1 is set while the search runs. The status is returned.
             If nStatusFound = 1 Then
                 Me.Invoke(ooCLBDatabaseSetProperty, nIndex, CByte(4), 2, CLB) 'clear search icon
                 Me.Invoke(ooCLBDatabaseSetProperty, nIndex, 2, 1, CLB) 'has full text cache
-                nStatusFound = 0
             ElseIf nStatusFound = 2 Then
                 Me.Invoke(ooCLBDatabaseSetProperty, nIndex, CByte(4), 3, CLB)  'file exist in pdf folder
-                nStatusFound = 0
             Else
                 Me.Invoke(ooCLBDatabaseSetProperty, nIndex, CByte(4), 4, CLB) 'not found
             End If

@@ -165,11 +165,9 @@ Partial Public Class CiteManager
 
                         Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(4), CInt(2), CLB})
                         Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(2), CInt(1), CLB})
-                        bSuccess = 0
                     ElseIf bSuccess = 2 Then
 
                         Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(4), CInt(3), CLB})
-                        bSuccess = 0
                     Else
 
                         Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(4), CInt(4), CLB})

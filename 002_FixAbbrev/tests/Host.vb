@@ -139,6 +139,7 @@ Friend Module Host
     End Function
 
     Private oPubmedSite As PubmedSite
+    Friend nPubmedPort As Integer
 
     ''' <summary>The PubMed stand-in on a free loopback port, once per process, with http_proxy pointing
     ''' this process's web requests at it.</summary>
@@ -146,7 +147,8 @@ Friend Module Host
         SyncLock App
             If oPubmedSite Is Nothing Then
                 oPubmedSite = New PubmedSite(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "records.txt"))
-                Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & oPubmedSite.Start(0))
+                nPubmedPort = oPubmedSite.Start(0)
+                Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & nPubmedPort)
             End If
             Return oPubmedSite
         End SyncLock
@@ -162,4 +164,13 @@ Friend Module Host
                         Return CType(a.TaskPanePubmed.Control, Pubmed)
                     End Function)
     End Function
+
+    ''' <summary>Waits, without holding the UI thread, until the condition (checked on it) holds.</summary>
+    Friend Sub WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal nSeconds As Integer = 20)
+        Dim tEnd As Date = Now.AddSeconds(nSeconds)
+        While Not OnUi(condition)
+            If Now > tEnd Then Throw New TimeoutException("condition not met in " & nSeconds & " s")
+            Thread.Sleep(100)
+        End While
+    End Sub
 End Module

@@ -1,0 +1,90 @@
+' The Cite Manager's jobs that ask PubMed, against the PubMed stand-in, behind the expiry check.
+Public Class PubmedCiteManagerTests
+
+    Private Shared Function BothPanes(ByVal sText As String, Optional ByVal sName As String = "") As Tuple(Of Pubmed, CiteManager)
+        Host.PubmedSite()
+        Dim cm As CiteManager = Host.CiteManagerOn(sText, sName)
+        Return Host.OnUi(Function()
+                             Globals.ThisAddIn.TaskPanePubmed.Visible = True
+                             Return Tuple.Create(CType(Globals.ThisAddIn.TaskPanePubmed.Control, Pubmed), cm)
+                         End Function)
+    End Function
+
+    <Fact>
+    Public Sub SelectedPubmedResultsAndClipboardLinkAreAdded()
+        Dim panes = BothPanes("text")
+        Dim pm As Pubmed = panes.Item1, cm As CiteManager = panes.Item2
+        Host.OnUi(Sub()
+                      pm.cmbOutput.Text = "PMID TI"
+                      pm.tbSearchTerm.Text = "mood[ti]"
+                      pm.tsbHere.PerformClick()
+                      Dim n As Integer = pm.rtbOutput.Text.IndexOf(vbLf) + 1
+                      pm.rtbOutput.Select(n, pm.rtbOutput.TextLength - n)
+                      cm.tsbPMID.PerformClick()
+                      Assert.Equal(2, cm.clbDatabase.Items.Count)
+                      Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<PMID>99999999</PMID>"))
+                      Assert.Equal(0, pm.rtbOutput.SelectionLength)
+                      Clipboard.SetText("http://www.ncbi.nlm.nih.gov/pubmed/11111111")
+                      cm.tsbPMID.PerformClick()
+                      Assert.Equal(3, cm.clbDatabase.Items.Count)
+                      Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<AU1>Roe</AU1><YR>2001</YR>") AndAlso s.Contains("<TI>Another study.</TI>"))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub MarkedReferencesAreUpdatedFromPubmed()
+        Dim cm As CiteManager = BothPanes("text").Item2
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe.Replace("Title testing.", "Old title."))
+                      cm.UpdateReferenceFromPubmedToolStripMenuItem.PerformClick()
+                  End Sub)
+        Host.WaitFor(Function() cm.sDB(0).Contains("<TI>Title testing.</TI>"))
+        Host.OnUi(Sub() Assert.Contains("Title testing.", cm.clbDatabase.GetText(0)))
+    End Sub
+
+    <Fact>
+    Public Sub FreeFullTextPdfIsDownloadedIntoTheReferenceFolder()
+        Dim cm As CiteManager = BothPanes("text", "paper.docx").Item2
+        Dim sPdf As String = IO.Path.Combine(Host.App.ActiveDocument.Path, "References", "2009Doe.pdf")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      cm.CheckAllToolStripMenuItem.PerformClick()
+                  End Sub)
+        Host.WaitFor(Function() cm.clbDatabase.GetProperty(1, 4) = 4 AndAlso cm.clbDatabase.GetProperty(0, 2) = 1)
+        Assert.StartsWith("%PDF", IO.File.ReadAllText(sPdf))
+        Host.OnUi(Sub()
+                      Assert.Equal(1, cm.clbDatabase.GetProperty(0, 3))
+                      Assert.False(IO.File.Exists(IO.Path.Combine(Host.App.ActiveDocument.Path, "References", "2001Roe.pdf")))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AbstractOfAReferenceShowsInThePubmedPane()
+        Dim panes = BothPanes("text")
+        Host.OnUi(Sub()
+                      panes.Item2.AddRef2DBList(Host.sRefDoe)
+                      panes.Item2.clbDatabase.SelectedIndex = 0
+                      panes.Item2.GetInTaskpaneToolStripMenuItem.PerformClick()
+                      Assert.Equal("12345667", panes.Item1.tbSearchTerm.Text)
+                      Assert.Contains("abbreviations such as ECG", panes.Item1.rtbOutput.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NoAnswerFromPubmedSaysSo()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.PubmedSite().Stop()
+        Try
+            Host.AnswerNextDialog("OK", Sub(f) Host.sExpiryAnswered = f.Text)
+            Host.OnUi(Sub()
+                          pm.tbSearchTerm.Text = "doe j[au]"
+                          pm.tsbHere.PerformClick()
+                          Assert.StartsWith("found: 0", pm.rtbOutput.Text)
+                      End Sub)
+        Finally
+            Host.PubmedSite().Start(Host.nPubmedPort)
+        End Try
+    End Sub
+
+End Class
