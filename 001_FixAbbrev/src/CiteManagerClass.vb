@@ -51,15 +51,19 @@ Partial Public Class CiteManager
     End Sub
 
     Sub ImportListThread()
-        'thread to call form, mainly to avoid form being locked and not able to be manipulated (like to change the background of currently selected reference
-        'Form must be called as a separate thread
+        'thread that waits for the import form; the form itself is made and shown on the control's
+        'thread, as Mono's forms run on one thread
 
         Try
             ooImportListThreadEnd = New oImportListThreadEnd(AddressOf ImportListThreadEnd)
             ooMyLog = New oMyLog(AddressOf MyLog)
 
-            Dim t As New ImportReferenceList
-            Dim eResult As System.Windows.Forms.DialogResult = t.ShowDialog()
+            Dim t As ImportReferenceList = Nothing
+            Dim eResult As System.Windows.Forms.DialogResult
+            Me.Invoke(Sub()
+                          t = New ImportReferenceList
+                          eResult = t.ShowDialog()
+                      End Sub)
             If eResult = System.Windows.Forms.DialogResult.OK Then
                 For Each x As TreeNode In t.tvRefs.Nodes
                     If x.Checked Then
@@ -83,7 +87,7 @@ Partial Public Class CiteManager
 
 
             End If
-            t.Dispose()
+            Me.Invoke(New MethodInvoker(AddressOf t.Dispose))
         Catch ex As Exception
             Invoke(ooMyLog, New Object() {"Error...ImportListThread"})
         End Try

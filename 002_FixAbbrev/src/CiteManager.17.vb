@@ -49,14 +49,18 @@ Partial Public Class CiteManager
     
     Public Sub ImportListThread()
         Try
-            ' The dialog runs on this worker thread, but list and log updates must run on the
-            ' control's own thread, so they go through Invoke.
+            ' This worker waits for the dialog, which is made and shown on the control's own thread
+            ' (Mono's forms run on one thread); list and log updates go there through Invoke too.
             ooImportListThreadEnd = New oImportListThreadEnd(AddressOf ImportListThreadEnd)
             ooMyLog = New oMyLog(AddressOf MyLog)
 
-            Dim f As New ImportReferenceList
+            Dim f As ImportReferenceList = Nothing
             Dim nCount As Integer
-            Dim dr As DialogResult = f.ShowDialog
+            Dim dr As DialogResult
+            Invoke(Sub()
+                       f = New ImportReferenceList
+                       dr = f.ShowDialog
+                   End Sub)
             If dr = DialogResult.OK Then
                 For Each nodedb As TreeNode In f.tvRefs.Nodes
                     If nodedb.Checked = True Then
@@ -72,7 +76,7 @@ Partial Public Class CiteManager
                     End If
                 Next
             End If
-            f.Dispose()
+            Invoke(New MethodInvoker(AddressOf f.Dispose))
         Catch ex As Exception
             Invoke(ooMyLog, "Error...ImportListThread")
         End Try

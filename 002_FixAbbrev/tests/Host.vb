@@ -57,7 +57,7 @@ Friend Module Host
                  Dim tmr As New System.Windows.Forms.Timer With {.Interval = 50}
                  AddHandler tmr.Tick, Sub()
                                           For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                              If f Is oInvoker OrElse Not f.Modal Then Continue For
+                                              If f Is oInvoker OrElse Not f.Modal OrElse Not f.IsHandleCreated OrElse Not f.Visible Then Continue For
                                               Dim b As Button = FindButton(f, sButton)
                                               If b Is Nothing Then Continue For
                                               tmr.Stop()

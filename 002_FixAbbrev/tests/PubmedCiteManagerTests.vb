@@ -87,4 +87,21 @@ Public Class PubmedCiteManagerTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ImportedListIsMatchedInPubmedAndAccepted()
+        Dim cm As CiteManager = BothPanes("text").Item2
+        Host.AnswerNextDialog("Accept", Sub(f)
+                                            Dim irl As ImportReferenceList = f
+                                            irl.tbRefs.Text = "1. Doe J, Smith AB. Title testing. J Name 2009;22:123-4." & vbCrLf & "2. Roe A. Another study. Other J 2001;3:5-9."
+                                            irl.btnToList.PerformClick()
+                                            irl.btnCheckPubmed.PerformClick()
+                                        End Sub)
+        Host.OnUi(Sub() cm.ImportListbetaToolStripMenuItem.PerformClick())
+        Host.WaitFor(Function() cm.clbDatabase.Items.Count = 2)
+        Host.OnUi(Sub()
+                      Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<PMID>12345667</PMID>"))
+                      Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<PMID>11111111</PMID>"))
+                  End Sub)
+    End Sub
+
 End Class

@@ -67,4 +67,35 @@ Public Class PubmedTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub OutputTemplatesAreEditedInTheFormatList()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.AnswerNextDialog("OK", Sub(f) CType(f, FormatList).tbList.Text = "YR bAU1 TI" & vbCrLf & "PMID iTI")
+        Host.OnUi(Sub()
+                      pm.btnEditFormatList.PerformClick()
+                      Assert.Equal("YR bAU1 TI/PMID iTI", Host.Settings.PubmedFormats)
+                      Assert.Equal({"YR bAU1 TI", "PMID iTI"}, pm.cmbOutput.Items.Cast(Of String).ToArray())
+                      pm.cmbOutput.Text = "PMID iTI"
+                      pm.tbSearchTerm.Text = "11111111[PMID]"
+                      pm.tsbHere.PerformClick()
+                      Assert.Contains("11111111 Another study.", pm.rtbOutput.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub BacktickQueriesTheSelectedOutputAndFontSizeRewritesIt()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.OnUi(Sub()
+                      pm.tbSearchTerm.Text = "11111111[PMID]"
+                      pm.tsbHere.PerformClick()
+                      pm.rtbOutput.Select(pm.rtbOutput.Text.IndexOf("Another"), 7)
+                      Dim keyPress As Reflection.MethodInfo = GetType(Pubmed).GetMethod("rtbOutput_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                      keyPress.Invoke(pm, {pm.rtbOutput, New KeyPressEventArgs("`"c)})
+                      Assert.Equal("11111111[PMID]|Another", pm.tbSearchTerm.Text)
+                      pm.nudFontSize.Value = 30
+                      Assert.Contains("\fs30", pm.rtbOutput.Rtf)
+                      Assert.DoesNotContain("\fs18", pm.rtbOutput.Rtf)
+                  End Sub)
+    End Sub
+
 End Class
