@@ -25,7 +25,6 @@ Partial Public Class CiteManager
                 For i = 0 To clbDatabase.Items.Count - 1
                     If clbDatabase.GetProperty(i, 4) = 7 Then
                         sField = sField & sDB(i)
-                        sField = sField & "</FSCite>"
                         If bUpdateWhenInsertingRef = False Then
                             nValidRef = nValidRef + 1
                             Dim sAllT As String
@@ -47,6 +46,7 @@ Partial Public Class CiteManager
                         End If
                     End If
                 Next
+                sField = sField & "</FSCite>"
                 newfield = .Fields.Add(.Range, WdFieldType.wdFieldIncludeText)
                 ' The result is left empty here, and UpdateDocAndList below rewrites the fields
                 ' and the list.

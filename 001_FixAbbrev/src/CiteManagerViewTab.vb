@@ -121,9 +121,9 @@ Partial Public Class CiteManager
             sFound = fld.Code.Text
             If System.Text.RegularExpressions.Regex.IsMatch(sFound, "FS.CITE") Then
                 If System.Text.RegularExpressions.Regex.IsMatch(sFound, "<MedCite") Then
-                    ' Any text in the field code before the first citation is discarded. The code
-                    ' is rebuilt from the fixed header set above.
-                    sFound = System.Text.RegularExpressions.Regex.Match(sFound, "(<MedCite.*)").Groups(1).Value
+                    ' Any text in the field code before the first citation or after the last is
+                    ' discarded. The code is rebuilt from the fixed header set above.
+                    sFound = System.Text.RegularExpressions.Regex.Match(sFound, "(<MedCite.*</MedCite>)").Groups(1).Value
                     ' Split drops the delimiter and yields an empty first piece, since the text
                     ' starts with it. For example, "<MedCite>a<MedCite>b" gives "", ">a" and ">b".
                     ' The empty piece is skipped and the prefix is put back below.

@@ -25,7 +25,6 @@ Partial Public Class CiteManager
             For nCount = 0 To clbDatabase.Items.Count - 1
                 If clbDatabase.GetProperty(nCount, 4) = 7 Then 'need to find only highlight ref
                     CitePrefix = CitePrefix & sDB.Item(nCount)
-                    CitePrefix = CitePrefix & "</FSCite>"
 
                     If bUpdateWhenInsertingRef = False Then
                         Count = Count + 1
@@ -48,7 +47,7 @@ Partial Public Class CiteManager
                     End If
                 End If
             Next
-
+            CitePrefix = CitePrefix & "</FSCite>"
 
             field = sSelection.Fields.Add(sSelection.Range, 68)
             If bUpdateWhenInsertingRef = True Then

@@ -200,8 +200,8 @@ Partial Public Class CiteManager
 
                 If Regex.IsMatch(sCode, "<MedCite") = True Then
                     '''
-                    ''' Extract after the first <MedCit>
-                    sCode = Regex.Match(sCode, "(<MedCite.*)").Groups(1).Value
+                    ''' Extract from the first <MedCite> to the last </MedCite>
+                    sCode = Regex.Match(sCode, "(<MedCite.*</MedCite>)").Groups(1).Value
 
                     '''
                     ''' split  here

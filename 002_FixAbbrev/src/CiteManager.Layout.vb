@@ -250,13 +250,13 @@ Partial Class CiteManager
         Me.InsertInDocumentToolStripMenuItem.Text = "Insert in document (Ctrl+I)"
         Me.HighlightInDocumentToolStripMenuItem.Name = "HighlightInDocumentToolStripMenuItem"
         Me.HighlightInDocumentToolStripMenuItem.Text = "Highlight in document"
-        Me.HighlightInDocumentToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FindThisReferenceInDocumentToolStripMenuItem, Me.DocumentSelectionInDatabaseToolStripMenuItem, Me.SelectedFromDocumentSelectionToolStripMenuItem})
+        Me.HighlightInDocumentToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FindThisReferenceInDocumentToolStripMenuItem, Me.DocumentSelectionInDatabaseToolStripMenuItem})
         Me.FindThisReferenceInDocumentToolStripMenuItem.Name = "FindThisReferenceInDocumentToolStripMenuItem"
         Me.FindThisReferenceInDocumentToolStripMenuItem.Text = "Find this reference in document (Ctrl+H)"
         Me.DocumentSelectionInDatabaseToolStripMenuItem.Name = "DocumentSelectionInDatabaseToolStripMenuItem"
-        Me.DocumentSelectionInDatabaseToolStripMenuItem.Text = "Document selection in database"
+        Me.DocumentSelectionInDatabaseToolStripMenuItem.Text = "Mark rows cited in the selection"
         Me.SelectedFromDocumentSelectionToolStripMenuItem.Name = "SelectedFromDocumentSelectionToolStripMenuItem"
-        Me.SelectedFromDocumentSelectionToolStripMenuItem.Text = "Mark rows of the document selection"
+        Me.SelectedFromDocumentSelectionToolStripMenuItem.Text = "From the selected fields"
         Me.ClearSelectionToolStripMenuItem.Name = "ClearSelectionToolStripMenuItem"
         Me.ClearSelectionToolStripMenuItem.Text = "Remove highlights and marks"
         Me.ClearSelectionToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ListOnlyToolStripMenuItem, Me.DocumentOnlyToolStripMenuItem, Me.BothToolStripMenuItem})
@@ -298,7 +298,7 @@ Partial Class CiteManager
         Me.MoveSelectedHereToolStripMenuItem.Text = "Move marked rows here"
         Me.DeleteReferenceToolStripMenuItem.Name = "DeleteReferenceToolStripMenuItem"
         Me.DeleteReferenceToolStripMenuItem.Text = "Delete reference"
-        Me.DeleteReferenceToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FromThisListToolStripMenuItem, Me.FromDocumentToolStripMenuItem, Me.FromBothToolStripMenuItem})
+        Me.DeleteReferenceToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.FromThisListToolStripMenuItem, Me.FromDocumentToolStripMenuItem, Me.FromBothToolStripMenuItem, Me.SelectedFromDocumentSelectionToolStripMenuItem})
         Me.FromThisListToolStripMenuItem.Name = "FromThisListToolStripMenuItem"
         Me.FromThisListToolStripMenuItem.Text = "From this list"
         Me.FromDocumentToolStripMenuItem.Name = "FromDocumentToolStripMenuItem"

@@ -295,7 +295,7 @@ Namespace Global.Microsoft.Office.Interop.Word
                     Dim s As Integer = Start, e As Integer = [End]
                     ' A field is in the range when its start is; a collapsed range is in the field round it.
                     For Each f As Field In Document.FieldList
-                        If If(e > s, s <= f.Start AndAlso (f.Start < e OrElse f.Finish = e), f.Start <= s AndAlso s <= f.Finish) Then list.Add(f)
+                        If If(e > s, s <= f.Start AndAlso (f.Start < e OrElse f.Start = Document.Text.Length), f.Start <= s AndAlso s <= f.Finish) Then list.Add(f)
                     Next
                 End If
                 Return New Fields(Me, list)

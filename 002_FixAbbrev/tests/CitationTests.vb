@@ -1,0 +1,97 @@
+' Citations in the document, through the Cite Manager pane's own code, behind the expiry check.
+Imports Word = Microsoft.Office.Interop.Word
+Imports System.Text.RegularExpressions
+
+Public Class CitationTests
+
+    Private Const sDoc As String = "One {{ ADDIN FS.CITE <FSCite>" & Host.sRefRoe & "</FSCite>||(x)}} two {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & Host.sRefRoe & "</FSCite>||(y)}} three." & vbCr & "{{ ADDIN FS.REFLIST ||}}"
+
+    ''' <summary>The pane on sDoc with Doe, Roe and Poe in the list, numbered by an update.</summary>
+    Private Shared Function Numbered() As CiteManager
+        Dim cm As CiteManager = Host.CiteManagerOn(sDoc)
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      cm.AddRef2DBList(Host.sRefDoe.Replace("Doe", "Poe"))
+                      cm.tsbUpdate.PerformClick()
+                      cm.ListOnlyToolStripMenuItem.PerformClick()
+                  End Sub)
+        Return cm
+    End Function
+
+    Private Shared Function Authors(ByVal f As Word.Field) As String
+        Return String.Join(",", Regex.Matches(f.Code.Text, "<AU1>(.*?)</AU1>").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
+    End Function
+
+    Private Shared Sub SetRightClickedRow(ByVal cm As CiteManager, ByVal n As Integer)
+        GetType(CiteManager).GetField("nItemRightClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(cm, n)
+    End Sub
+
+    <Fact>
+    Public Sub InsertPutsMarkedAndSelectedReferencesInOneFieldAndNumbersIt()
+        Dim cm As CiteManager = Numbered()
+        Host.OnUi(Sub()
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      Host.App.Selection.Start = doc.Range().Text.IndexOf("three")
+                      Host.App.Selection.End = Host.App.Selection.Start
+                      cm.clbDatabase.SetProperty(0, 4, 7)
+                      cm.clbDatabase.SelectedIndex = 2
+                      cm.InsertInDocumentToolStripMenuItem.PerformClick()
+                      Dim f As Word.Field = doc.Fields(3)
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & cm.sDB(2) & "</FSCite>", f.Code.Text)
+                      Assert.Equal("2,3", f.Result.Text)
+                      Assert.Contains("3." & vbTab & "Poe J. Title testing.", doc.Fields(4).Result.Text)
+                      Assert.All(Enumerable.Range(0, 3), Sub(i) Assert.Equal(0, cm.clbDatabase.GetProperty(i, 4)))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FindHighlightsTheReferencesCitationsAndRemoveClearsThem()
+        Dim cm As CiteManager = Numbered()
+        Host.OnUi(Sub()
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      cm.clbDatabase.SelectedIndex = 0
+                      cm.FindThisReferenceInDocumentToolStripMenuItem.PerformClick()
+                      Assert.Equal({Word.WdColorIndex.wdNoHighlight, Word.WdColorIndex.wdYellow, Word.WdColorIndex.wdNoHighlight}, {doc.Fields(1).Highlight, doc.Fields(2).Highlight, doc.Fields(3).Highlight})
+                      Assert.Equal(7, cm.clbDatabase.GetProperty(0, 4))
+                      cm.DocumentOnlyToolStripMenuItem.PerformClick()
+                      Assert.Equal(Word.WdColorIndex.wdNoHighlight, doc.Fields(2).Highlight)
+                      Assert.Equal(7, cm.clbDatabase.GetProperty(0, 4))
+                      cm.FindThisReferenceInDocumentToolStripMenuItem.PerformClick()
+                      cm.BothToolStripMenuItem.PerformClick()
+                      Assert.Equal(Word.WdColorIndex.wdNoHighlight, doc.Fields(2).Highlight)
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(0, 4))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteFromDocumentListBothAndSelectedFields()
+        Dim cm As CiteManager = Numbered()
+        Host.OnUi(Sub()
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      ' Roe from the selected (second) field only
+                      Host.App.Selection.Start = doc.Fields(2).Result.Start
+                      Host.App.Selection.End = doc.Fields(2).Result.End
+                      cm.clbDatabase.SetProperty(1, 4, 7)
+                      SetRightClickedRow(cm, 1)
+                      cm.SelectedFromDocumentSelectionToolStripMenuItem.PerformClick()
+                      Assert.Equal("Roe", Authors(doc.Fields(1)))
+                      Assert.Equal("Doe", Authors(doc.Fields(2)))
+                      ' Roe from the document: its last field goes
+                      cm.FromDocumentToolStripMenuItem.PerformClick()
+                      Assert.Equal(2, doc.Fields.Count)
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & "</FSCite>", doc.Fields(1).Code.Text)
+                      Assert.Equal(3, cm.clbDatabase.Items.Count)
+                      ' Roe from the list; then Doe from both
+                      cm.FromThisListToolStripMenuItem.PerformClick()
+                      Assert.Equal(2, cm.clbDatabase.Items.Count)
+                      Assert.DoesNotContain(cm.sDB.Cast(Of String), Function(s) s.Contains("<AU1>Roe</AU1>"))
+                      cm.ListOnlyToolStripMenuItem.PerformClick()
+                      SetRightClickedRow(cm, 0)
+                      cm.FromBothToolStripMenuItem.PerformClick()
+                      Assert.Equal(1, cm.clbDatabase.Items.Count)
+                      Assert.Equal(1, doc.Fields.Count)
+                  End Sub)
+    End Sub
+
+End Class
