@@ -94,4 +94,55 @@ Public Class CitationTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub FixOneAbbreviationDefinesItOnceAndShortensTheRest()
+        Dim cm As CiteManager = Host.CiteManagerOn("The heart rate (HR) was high. Later the heart rate  (HR) fell, heart rate rose.")
+        Host.OnUi(Sub()
+                      Host.App.Selection.Start = 4
+                      Host.App.Selection.End = 19
+                      cm.btnFixOneAbbrev.PerformClick()
+                      Assert.Equal("The heart rate (HR) was high. Later the HR fell, HR rose.", Host.App.ActiveDocument.Range().Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub JournalNamesAreFixedFromTheFindReplaceFile()
+        Dim cm As CiteManager = Host.CiteManagerOn("In N Engl J Med and in Lancet; not N Engl J Medicine.")
+        Dim sFile As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(sFile, {"N Engl J Med:New England Journal of Medicine", "no colon here", "Lancet:The Lancet"})
+        Dim sOld As String = Host.Settings.FixesFile
+        Try
+            Host.Settings.FixesFile = sFile
+            Host.OnUi(Sub()
+                          cm.tsbFixJournaNames.PerformClick()
+                          Assert.Equal("In New England Journal of Medicine and in The Lancet; not N Engl J Medicine.", Host.App.ActiveDocument.Range().Text)
+                      End Sub)
+            ' With no fixes file the user is asked for one; No leaves the text as it is.
+            Host.Settings.FixesFile = sFile & ".missing"
+            Host.AnswerNextDialog("No")
+            Host.OnUi(Sub()
+                          cm.tsbFixJournaNames.PerformClick()
+                          Assert.StartsWith("In New England", Host.App.ActiveDocument.Range().Text)
+                      End Sub)
+        Finally
+            Host.Settings.FixesFile = sOld
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FixesRemoveRepeatedRecordsAndCommentsInTitles()
+        Dim sCommented As String = Host.sRefRoe.Replace("Another study.", "Another study. [Comment]")
+        Dim cm As CiteManager = Host.CiteManagerOn("One {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & Host.sRefDoe & sCommented & "</FSCite>||(x)}}.")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(sCommented)
+                      cm.tsbFixes.PerformClick()
+                      Dim sCode As String = Host.App.ActiveDocument.Fields(1).Code.Text
+                      Assert.Equal(1, Regex.Matches(sCode, "<AU1>Doe</AU1>").Count)
+                      Assert.DoesNotContain("[Comment]", sCode)
+                      Assert.DoesNotContain("[Comment]", cm.sDB(1))
+                      Assert.DoesNotContain("[Comment]", cm.clbDatabase.GetText(1))
+                  End Sub)
+    End Sub
+
 End Class
