@@ -412,7 +412,7 @@ Partial Public Class CiteManager
                         Dim m As Match = Regex.Match(Me.sDB(n), "<TI>(.*)</TI>")
                         Dim sTI As String = m.Groups(1).Value
 
-                        UpdateReferenceInDocumentAUTIYR(sAU1, sYR, sTI, itemFromIndex, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
+                        UpdateReferenceInDocumentAUTIYR(sAU1, sYR, sTI, n, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
 
                         ' The item is copied to the target position and the original is removed.
                         ' Items and sDB must stay in step.

@@ -421,7 +421,7 @@ Partial Public Class CiteManager
                 sCite = System.Text.RegularExpressions.Regex.Replace(sCite, "<PMID>.*</PMID>", "<PMID>" & mr.rtbPMID2.Text & "</PMID>")
                 sCite = System.Text.RegularExpressions.Regex.Replace(sCite, "<JN>.*</JN>", "<JN>" & mr.rtbJN2.Text & "</JN>")
                 sCite = System.Text.RegularExpressions.Regex.Replace(sCite, "<AUS>.*</AUS>", "<AUS>" & mr.rtbAUs2.Text & "</AUS>")
-                sCite = System.Text.RegularExpressions.Regex.Replace(sCite, "    <Notes>.*</Notes>", "<Notes>" & mr.rtbNotes2.Text & "</Notes>")
+                sCite = System.Text.RegularExpressions.Regex.Replace(sCite, "<Notes>.*</Notes>", "<Notes>" & mr.rtbNotes2.Text & "</Notes>")
                 sCite = System.Text.RegularExpressions.Regex.Replace(sCite, "<Head>.*</Head>", "<Head>" & mr.rtbHeadings2.Text & "</Head>")
                 If System.Text.RegularExpressions.Regex.IsMatch(sA, ",") Then 'strip any initials
                     ' The lazy match keeps the text before the first comma for the list caption;
@@ -482,7 +482,7 @@ Partial Public Class CiteManager
                             sCurrentfield = fld.Code.Text
                             If System.Text.RegularExpressions.Regex.IsMatch(sCurrentfield, "FS.CITE") Then
                                 If System.Text.RegularExpressions.Regex.IsMatch(sCurrentfield, "<MedCite") Then
-                                    sCurrentfield = System.Text.RegularExpressions.Regex.Match(sCurrentfield, "(<MedCite.*)").Groups(1).Value
+                                    sCurrentfield = System.Text.RegularExpressions.Regex.Match(sCurrentfield, "(<MedCite.*</MedCite>)").Groups(1).Value
                                     aFields = System.Text.RegularExpressions.Regex.Split(sCurrentfield, "<MedCite")
                                     For Each sCite In aFields
                                         If sCite <> "" Then

@@ -88,7 +88,7 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
                 sDI = Regex.Replace(sDI, "<PMID>.*</PMID>", "<PMID>" + frmMergeReference.rtbPMID2.Text + "</PMID>")
                 sDI = Regex.Replace(sDI, "<JN>.*</JN>", "<JN>" + frmMergeReference.rtbJN2.Text + "</JN>")
                 sDI = Regex.Replace(sDI, "<AUS>.*</AUS>", "<AUS>" + frmMergeReference.rtbAUs2.Text + "</AUS>")
-                sDI = Regex.Replace(sDI, "    <Notes>.*</Notes>", "<Notes>" + frmMergeReference.rtbNotes2.Text + "</Notes>")
+                sDI = Regex.Replace(sDI, "<Notes>.*</Notes>", "<Notes>" + frmMergeReference.rtbNotes2.Text + "</Notes>")
                 sDI = Regex.Replace(sDI, "<Head>.*</Head>", "<Head>" + frmMergeReference.rtbHeadings2.Text + "</Head>")
                 ' The label shows only the text before the first comma, so "Smith, J" becomes
                 ' "Smith" and the label reads "[2001 Smith] Title".
@@ -146,7 +146,7 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
                             sCite = wc.Code.Text
                             If Regex.IsMatch(sCite, "FS.CITE") Then
                                 If Regex.IsMatch(sCite, "<MedCite") Then
-                                    sCite = Regex.Match(sCite, "(<MedCite.*)").Groups(1).Value
+                                    sCite = Regex.Match(sCite, "(<MedCite.*</MedCite>)").Groups(1).Value
                                     ' Splitting on "<MedCite" strips that marker from every piece.
                                     ' Unmatched pieces get it back below, while a matched piece is
                                     ' replaced by the whole record from sDB.

@@ -352,7 +352,7 @@ Partial Public Class CiteManager
                         Dim sAU1 As String = Regex.Match(sDB(i), "<AU1>(.*)</AU1>").Groups(1).Value
                         Dim sYR As String = Regex.Match(sDB(i), "<YR>(.*)</YR>").Groups(1).Value
                         Dim sTI As String = Regex.Match(sDB(i), "<TI>(.*)</TI>").Groups(1).Value
-                        UpdateReferenceInDocumentAUTIYR(sAU1, sYR, sTI, itemFromIndex, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
+                        UpdateReferenceInDocumentAUTIYR(sAU1, sYR, sTI, i, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
                         clbDatabase.Items.Insert(nItemRightClick, clbDatabase.Items(i))
                         sDB.Insert(nItemRightClick, sDB(i))
                         ' Inserting above the item shifts it down by one, so the original is at i

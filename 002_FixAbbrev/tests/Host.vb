@@ -173,4 +173,9 @@ Friend Module Host
             Thread.Sleep(100)
         End While
     End Sub
+
+    ''' <summary>A click on a control that has no PerformClick, such as a label used as a link.</summary>
+    Friend Sub Click(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
 End Module

@@ -1,0 +1,70 @@
+' The Cite Manager's reference list and its files, through the pane's own code, behind the expiry check.
+Imports Word = Microsoft.Office.Interop.Word
+Imports System.Text.RegularExpressions
+
+Public Class ListTests
+
+    Private Shared Sub SetRightClickedRow(ByVal cm As CiteManager, ByVal n As Integer)
+        GetType(CiteManager).GetField("nItemRightClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(cm, n)
+    End Sub
+
+    <Fact>
+    Public Sub MergeKeepsTheEditedRecordAndPointsCitationsAtIt()
+        Dim sPoe As String = Host.sRefDoe.Replace("<AU1>Doe</AU1>", "<AU1>Poe</AU1>").Replace("<Notes></Notes>", "<Notes>old note</Notes>")
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & sPoe & Host.sRefRoe & "</FSCite>||(1)}} b {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(2)}}.")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(sPoe)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      SetRightClickedRow(cm, 1)
+                      cm.SelectToMergeToolStripMenuItem.PerformClick()
+                      SetRightClickedRow(cm, 0)
+                  End Sub)
+        Host.AnswerNextDialog("Merge", Sub(f)
+                                           Dim mr As MergeReference = f
+                                           Assert.Equal("old note", mr.rtbNotes.Text)
+                                           mr.rtbNotes2.Text = "merged note"
+                                       End Sub)
+        Host.OnUi(Sub()
+                      cm.MergeWithSelectionToolStripMenuItem.PerformClick()
+                      Assert.Equal(2, cm.clbDatabase.Items.Count)
+                      Assert.Contains("<AU1>Doe</AU1>", cm.sDB(0))
+                      Assert.Contains("<Notes>merged note</Notes>", cm.sDB(0))
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", doc.Fields(1).Code.Text)
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & "</FSCite>", doc.Fields(2).Code.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HeadingRenameReachesListAndFieldsAndMarkedRowsMoveUnderAHeading()
+        Dim sRoeCardio As String = Host.sRefRoe.Replace("<Head>Other</Head>", "<Head>Cardio</Head>")
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(1)}} b {{ ADDIN FS.CITE <FSCite>" & sRoeCardio & "</FSCite>||(2)}}.")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(sRoeCardio)
+                      cm.tsbHeadings.PerformClick()
+                      Dim rows = Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) cm.clbDatabase.GetText(i)).ToList()
+                      Dim nOther As Integer = rows.IndexOf("Other")
+                      Assert.True(nOther >= 0, String.Join("|", rows))
+                      cm.clbDatabase.SelectedIndex = nOther
+                      cm.tbEditHeading.Text = "Methods"
+                      Host.Click(cm.lblHeadingUpdate)
+                      Assert.Equal("Methods", cm.clbDatabase.GetText(nOther))
+                      Assert.Contains("<Head>Methods</Head>", cm.sDB(nOther + 1))
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      Assert.Contains("<Head>Methods</Head>", doc.Fields(1).Code.Text)
+                      ' Roe, marked, moves under the renamed heading
+                      Dim nRoe As Integer = rows.FindIndex(Function(s) s.Contains("Roe"))
+                      cm.ListOnlyToolStripMenuItem.PerformClick()
+                      cm.clbDatabase.SetProperty(nRoe, 4, 7)
+                      SetRightClickedRow(cm, nOther + 1)
+                      cm.MoveSelectedHereToolStripMenuItem.PerformClick()
+                      Dim nMoved As Integer = Enumerable.Range(0, cm.clbDatabase.Items.Count).First(Function(i) cm.clbDatabase.GetText(i).Contains("Roe"))
+                      Assert.Contains("<Head>Methods</Head>", cm.sDB(nMoved))
+                      Assert.Contains("<Head>Methods</Head>", doc.Fields(2).Code.Text)
+                      Assert.Equal(1, Regex.Matches(doc.Fields(2).Code.Text, "</FSCite>").Count)
+                  End Sub)
+    End Sub
+
+End Class
