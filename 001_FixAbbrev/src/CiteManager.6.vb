@@ -274,7 +274,7 @@ Partial Public Class CiteManager
             ' timeLastPubmedCall gates the next call through LoopTillPubmedGreen. This pause comes
             ' after GetResponse, so it spaces out calls rather than delaying this one.
             LoopTillPubmedGreen()
-            TimerPubmed3perS.Start()
+            Me.Invoke(New MethodInvoker(AddressOf TimerPubmed3perS.Start)) ' on the pane's thread, from the PDF thread too
             timeLastPubmedCall = Now
             mySR = New IO.StreamReader(httpResponse.GetResponseStream)
             bPubmedGreen = False

@@ -145,8 +145,9 @@ Partial Public Class CiteManager
             ooMyLog = New oMyLog(AddressOf MyLog)
             ooCLBSetProperty = New oCLBSetProperty(AddressOf CLBSetProperty)
             ooImportListThreadEnd = New oImportListThreadEnd(AddressOf ImportListThreadEnd)
-            ' The right-clicked item gets a 7, so it is among the items refreshed.
-            clbDatabase.SetProperty(nItemRightClick, 4, 7)
+            ' The right-clicked item gets a 7, so it is among the items refreshed; the list is
+            ' changed on its own thread.
+            Me.Invoke(ooCLBSetProperty, nItemRightClick, CByte(4), CByte(7))
             Try
 
                 Dim clbOneRef As New CustomCheckedListBox
@@ -223,7 +224,7 @@ Partial Public Class CiteManager
                 ' The request is sent before LoopTillPubmedGreen runs. After it, the timer
                 ' restarts and bPubmedGreen is cleared, so the next call waits again.
                 LoopTillPubmedGreen()
-                TimerPubmed3perS.Start()
+                Me.Invoke(New MethodInvoker(AddressOf TimerPubmed3perS.Start)) ' on the pane's thread, from the update thread
                 timeLastPubmedCall = Now()
                 StreamReader = New System.IO.StreamReader(WebResponseObject.GetResponseStream)
 

@@ -143,7 +143,8 @@ Partial Public Class CiteManager
             ooCLBSetProperty = AddressOf CLBSetProperty
             ooImportListThreadEnd = AddressOf ImportListThreadEnd
 
-            clbDatabase.SetProperty(nItemRightClick, 4, 7)
+            ' The list is changed on its own thread.
+            Me.Invoke(ooCLBSetProperty, nItemRightClick, CByte(4), CByte(7))
 
             Try
 
@@ -235,7 +236,8 @@ Partial Public Class CiteManager
                 ' Each request waits in LoopTillPubmedGreen and then restarts the timer and stamps
                 ' the call time, which spaces out calls to the service.
                 LoopTillPubmedGreen()
-                TimerPubmed3perS.Start()
+                ' This runs on the update thread; the pane's timer is started on the pane's thread.
+                Invoke(New MethodInvoker(AddressOf TimerPubmed3perS.Start))
                 timeLastPubmedCall = Now
 
                 myStreamReader = New IO.StreamReader(myWebResponse.GetResponseStream)

@@ -206,7 +206,7 @@ Partial Public Class CiteManager
             ' The wait and timer restart come after the response, and timeLastPubmedCall is
             ' stamped after every fetch.
             LoopTillPubmedGreen()
-            TimerPubmed3perS.Start()
+            Invoke(New MethodInvoker(AddressOf TimerPubmed3perS.Start)) ' on the pane's thread, from the PDF thread
             timeLastPubmedCall = Now()
 
 

@@ -67,4 +67,89 @@ Public Class ListTests
                   End Sub)
     End Sub
 
+    Private Shared Function Rows(ByVal cm As CiteManager) As String
+        Return String.Join("|", Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) Regex.Match(cm.clbDatabase.GetText(i), "\[(.*?)\]").Groups(1).Value))
+    End Function
+
+    <Fact>
+    Public Sub SortByYearBothWaysAndRefreshKeepsTheSort()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.tsbSortYearAscending.PerformClick()
+                      Assert.Equal("2009 Doe|2001 Roe", Rows(cm))
+                      Assert.Contains("<AU1>Doe</AU1>", cm.sDB(0))
+                      cm.tsbSortYear.PerformClick()
+                      Assert.Equal("2001 Roe|2009 Doe", Rows(cm))
+                      cm.AddRef2DBList(Host.sRefDoe.Replace("2009", "2015").Replace("Doe", "Zed"))
+                      cm.tsbRefresh.PerformClick()
+                      Assert.Equal("2001 Roe|2009 Doe|2015 Zed", Rows(cm))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FilterByWordsHidesOtherRowsAndRemoveShowsThemAgain()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.tbCLBSearch.Text = "another roe"
+                      GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cm.tbCLBSearch, {New KeyPressEventArgs("e"c)})
+                  End Sub)
+        Host.WaitFor(Function() cm.clbDatabase.GetProperty(1, 6) = 1)
+        Host.OnUi(Sub()
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(0, 6))
+                      Host.Click(cm.lblRemoveSearch)
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(1, 6))
+                      Assert.Equal("", cm.tbCLBSearch.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RowHeightAndMarkingAllAndNone()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.DoubleToolStripMenuItem.PerformClick()
+                      Assert.Equal(2, cm.clbDatabase.Lines)
+                      cm.SingleToolStripMenuItem.PerformClick()
+                      Assert.Equal(1, cm.clbDatabase.Lines)
+                      cm.AllToolStripMenuItem.PerformClick()
+                      Assert.Equal(7, cm.clbDatabase.GetProperty(1, 4))
+                      Assert.Contains("<YR>2001</YR>", cm.sSelectedList)
+                      Assert.Contains("<YR>2009</YR>", cm.sSelectedList)
+                      cm.NoneToolStripMenuItem.PerformClick()
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(1, 4))
+                      Assert.Equal("", cm.sSelectedList)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsPubmedWebStringTimeOutsAndTheSettingsForm()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Host.OnUi(Sub()
+                      cm.tbPubmedWebString.Text = "http://www.ncbi.nlm.nih.gov/pubmed/?mine="
+                      Host.Click(cm.lblSavePubmedString)
+                      Host.Click(cm.lblDefaultPubmedString)
+                      Assert.Equal("http://www.ncbi.nlm.nih.gov/pubmed/", cm.tbPubmedWebString.Text)
+                      Host.Click(cm.lblLoadPubmedWebString)
+                      Assert.Equal("http://www.ncbi.nlm.nih.gov/pubmed/?mine=", cm.tbPubmedWebString.Text)
+                      cm.ebWebReqTimeOut.Text = "7"
+                      cm.tbPDFDLTimeOut.Text = "9"
+                      Assert.Equal("7", Host.Settings.WebTimeOut)
+                      Assert.Equal("9", Host.Settings.PDFDownloadTimeOut)
+                  End Sub)
+        Host.AnswerNextDialog("OK", Sub(f)
+                                        Dim sf As SettingsForm = f
+                                        sf.tbSettings.Text = sf.tbSettings.Text.Replace("All authors{", "Short{")
+                                    End Sub)
+        Host.OnUi(Sub()
+                      cm.tsbSettings.PerformClick()
+                      Assert.Equal({"JAMA", "Short"}, cm.cmbCitationFormat.Items.Cast(Of String).ToArray())
+                      Assert.Contains("/Short{", Host.Settings.CitationFormat)
+                  End Sub)
+    End Sub
+
 End Class
