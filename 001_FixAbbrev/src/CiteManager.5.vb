@@ -506,7 +506,7 @@ Partial Public Class CiteManager
 
                     sNewCite = xfield.Code.Text
                     If Regex.IsMatch(sNewCite, "FS.CITE") AndAlso Regex.IsMatch(sNewCite, "<MedCite") Then
-                        sNewCite = Regex.Match(sNewCite, "(<MedCite.*)").Groups(1).Value
+                        sNewCite = Regex.Match(sNewCite, "(<MedCite.*</MedCite>)").Groups(1).Value
                         ' Splitting on "<MedCite" drops the marker, so it is put back in front of
                         ' each piece. The empty piece before the first marker is skipped.
                         y = Regex.Split(sNewCite, "<MedCite")

@@ -203,7 +203,7 @@ Public Class RefMan
                 sText = oField.Code.Text()
 
                 If Regex.IsMatch(sText, ("FS.CITE")) And Regex.IsMatch(sText, "<MedCite") Then
-                    sText = Regex.Match(sText, "(<MedCite.*)").Groups(1).Value
+                    sText = Regex.Match(sText, "(<MedCite.*</MedCite>)").Groups(1).Value
                     Dim sRefs() As String
                     ' The split drops the "<MedCite" marker, which is added back below; the first
                     ' piece is empty because the text starts with the marker.

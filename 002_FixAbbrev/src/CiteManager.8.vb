@@ -420,9 +420,9 @@ Partial Public Class CiteManager
                     sField = fiCur.Code.Text
                     If Regex.IsMatch(sField, "FS.CITE") Then
                         If Regex.IsMatch(sField, "<MedCite") Then
-                            ' Everything before the first <MedCite is dropped. Split removes the
-                            ' marker, so it is added back to each part.
-                            sField = Regex.Match(sField, "(<MedCite.*)").Groups(1).Value()
+                            ' Everything before the first <MedCite and after the last </MedCite> is dropped. Split
+                            ' removes the marker, so it is added back to each part.
+                            sField = Regex.Match(sField, "(<MedCite.*</MedCite>)").Groups(1).Value()
                             aFoundItems = Regex.Split(sField, "<MedCite")
                             For Each sCite1 In aFoundItems
                                 If sCite1 <> "" Then

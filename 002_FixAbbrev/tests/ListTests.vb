@@ -39,7 +39,7 @@ Public Class ListTests
     <Fact>
     Public Sub HeadingRenameReachesListAndFieldsAndMarkedRowsMoveUnderAHeading()
         Dim sRoeCardio As String = Host.sRefRoe.Replace("<Head>Other</Head>", "<Head>Cardio</Head>")
-        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(1)}} b {{ ADDIN FS.CITE <FSCite>" & sRoeCardio & "</FSCite>||(2)}}.")
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(1)}} b {{ ADDIN FS.CITE <FSCite>" & sRoeCardio & Host.sRefDoe & "</FSCite>||(2)}}.")
         Host.OnUi(Sub()
                       cm.AddRef2DBList(Host.sRefDoe)
                       cm.AddRef2DBList(sRoeCardio)
