@@ -579,6 +579,8 @@ Partial Class CiteManager
         Me.cmbToFormat.Name = "cmbToFormat"
         Me.cmbToFormat.Dock = System.Windows.Forms.DockStyle.Fill
         Me.cmbToFormat.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbToFormat.Items.AddRange(New Object() {"FS", "EN"})
+        Me.cmbToFormat.SelectedIndex = 0
         Me.Label4.Name = "Label4"
         Me.Label4.Text = "Web time-out (ms)"
         Me.Label4.AutoSize = True

@@ -145,4 +145,37 @@ Public Class CitationTests
                   End Sub)
     End Sub
 
+    Private Const sEndNote As String = " ADDIN EN.CITE <EndNote><Cite><Author>Doe</Author><Year>2009</Year><RecNum>1</RecNum><record><titles><title>Title testing.</title><secondary-title>Journal Name</secondary-title></titles><pages>123-4</pages><volume>22</volume><accession-num>12345667</accession-num><contributors><authors><author>Doe, J.</author></authors></contributors></record></Cite></EndNote>"
+
+    <Fact>
+    Public Sub OtherCitationFieldsAreConvertedAndUnknownOnesHighlighted()
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{" & sEndNote & "||(Doe, 2009)}} b {{ ADDIN XY.CITE <Other/>||(?)}}.")
+        Host.OnUi(Sub()
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      Host.Click(cm.lblTryAll)
+                      Assert.Equal(1, cm.clbDatabase.Items.Count)
+                      Assert.Equal("[2009 Doe] Title testing.", cm.clbDatabase.GetText(0))
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & "</FSCite>", doc.Fields(1).Code.Text)
+                      Assert.Contains("<PMID>12345667</PMID>", cm.sDB(0))
+                      Assert.Equal(Word.WdColorIndex.wdNoHighlight, doc.Fields(1).Highlight)
+                      Assert.Equal(Word.WdColorIndex.wdYellow, doc.Fields(2).Highlight)
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ChosenImportFormatConvertsAndExportsToEndNote()
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{" & sEndNote & "||(Doe, 2009)}}.")
+        Host.OnUi(Sub()
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      cm.cmbImportFormat.SelectedIndex = 0
+                      cm.cmbToFormat.SelectedItem = "EN"
+                      Host.Click(cm.lblExcecuteImportFormat)
+                      Dim sCode As String = doc.Fields(1).Code.Text
+                      Assert.StartsWith(" ADDIN EN.CITE", sCode)
+                      Assert.Contains("Doe", sCode)
+                      Assert.DoesNotContain("<MedCite>", sCode)
+                      Assert.Equal(Word.WdColorIndex.wdNoHighlight, doc.Fields(1).Highlight)
+                  End Sub)
+    End Sub
+
 End Class
