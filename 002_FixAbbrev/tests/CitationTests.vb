@@ -178,4 +178,32 @@ Public Class CitationTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CitationStylesAreDesignedAddedSavedAndRemoved()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Host.AnswerNextDialog("OK", Sub(f)
+                                        Dim d As DesignCitationFormat = f
+                                        Host.Click(d.lblAddCitationFormat)
+                                        d.cmbCitationFormat.Text = "Mine"
+                                        d.tbCitationFormat.Text = "AU1 YR. TI."
+                                        Host.Click(d.lblSaveCitationFormats)
+                                        Assert.Contains("Title testing.", d.rtbExample.Text)
+                                    End Sub)
+        Host.OnUi(Sub() Host.Click(cm.lblDesignCitationFormat))
+        Host.OnUi(Sub()
+                      Assert.Contains("/Mine{AU1 YR. TI.}", Host.Settings.CitationFormat)
+                      Assert.Contains("Mine", cm.cmbCitationFormat.Items.Cast(Of String))
+                  End Sub)
+        Host.AnswerNextDialog("OK", Sub(f)
+                                        Dim d As DesignCitationFormat = f
+                                        d.cmbCitationFormat.SelectedItem = "Mine"
+                                        Host.Click(d.lblRemoveCitationFormat)
+                                    End Sub)
+        Host.OnUi(Sub()
+                      Host.Click(cm.lblDesignCitationFormat)
+                      Assert.DoesNotContain("Mine{", Host.Settings.CitationFormat)
+                      Assert.DoesNotContain("Mine", cm.cmbCitationFormat.Items.Cast(Of String))
+                  End Sub)
+    End Sub
+
 End Class
