@@ -206,4 +206,26 @@ Public Class CitationTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub WithNoDocumentOpenTheDocumentJobsDoNothing()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Dim pm As Pubmed = Host.OnUi(Function() CType(Globals.ThisAddIn.TaskPanePubmed.Control, Pubmed))
+        Dim oldDoc As Word.Document = Host.App.ActiveDocument
+        Host.App.ActiveDocument = Nothing
+        Try
+            Host.OnUi(Sub()
+                          cm.btnFixOneAbbrev.PerformClick()
+                          cm.btnHighlight.PerformClick()
+                          pm.tbSearchTerm.Text = "doe j[au]"
+                          pm.tsbDocument.PerformClick()
+                          Dim sLog As String = CType(Globals.ThisAddIn.formActivityLog, ActivityLog).tbLog.Text
+                          Assert.DoesNotContain("Error...btnFixOneAbbrev_Click", sLog)
+                          Assert.DoesNotContain("Error...btnHighlight_Click", sLog)
+                      End Sub)
+            Assert.Empty(Host.UiErrors)
+        Finally
+            Host.App.ActiveDocument = oldDoc
+        End Try
+    End Sub
+
 End Class

@@ -152,4 +152,23 @@ Public Class ListTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub UnsavedDocumentOrMissingDatabaseFileLeaveTheListAsItIs()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.tsbSave.PerformClick()
+                      cm.tsbCheckPdfFiles.PerformClick()
+                      Assert.Equal("Save file", cm.Msg.Text)
+                  End Sub)
+        Dim cm2 As CiteManager = Host.CiteManagerOn("text", "paper.docx")
+        Host.OnUi(Sub()
+                      cm2.AddRef2DBList(Host.sRefRoe)
+                      cm2.tsbLoad.PerformClick()
+                      Assert.Equal(1, cm2.clbDatabase.Items.Count)
+                      Assert.Empty(IO.Directory.GetFiles(Host.App.ActiveDocument.Path))
+                      Assert.DoesNotContain("error..btnLoad_Click", CType(Globals.ThisAddIn.formActivityLog, ActivityLog).tbLog.Text)
+                  End Sub)
+    End Sub
+
 End Class
