@@ -25,20 +25,27 @@ Friend Module Host
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", IO.Path.Combine(IO.Path.GetTempPath(), "fixabbrev-settings-" & Guid.NewGuid.ToString("N")))
         Dim ready As New ManualResetEvent(False)
         Dim f As Form = Nothing
+        Dim failure As Exception = Nothing
         Dim t As New Thread(Sub()
-                                f = New Form With {.Text = "host", .Size = New System.Drawing.Size(900, 600)}
-                                Dim pnlPanes As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
-                                f.Controls.Add(pnlPanes)
-                                Microsoft.Office.Tools.CustomTaskPaneCollection.HostPaneArea = pnlPanes
-                                AddHandler Application.ThreadException, Sub(sender, e) UiErrors.Add(e.Exception)
-                                f.Show()
-                                ready.Set()
-                                Application.Run()
+                                Try
+                                    f = New Form With {.Text = "host", .Size = New System.Drawing.Size(900, 600)}
+                                    Dim pnlPanes As New FlowLayoutPanel With {.Dock = DockStyle.Fill}
+                                    f.Controls.Add(pnlPanes)
+                                    Microsoft.Office.Tools.CustomTaskPaneCollection.HostPaneArea = pnlPanes
+                                    AddHandler Application.ThreadException, Sub(sender, e) UiErrors.Add(e.Exception)
+                                    f.Show()
+                                Catch ex As Exception
+                                    failure = ex
+                                Finally
+                                    ready.Set()
+                                End Try
+                                If failure Is Nothing Then Application.Run()
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)
         t.IsBackground = True
         t.Start()
         ready.WaitOne()
+        If failure IsNot Nothing Then Throw New InvalidOperationException("the host window did not start", failure)
         Return f
     End Function
 
