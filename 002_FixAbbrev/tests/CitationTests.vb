@@ -23,10 +23,6 @@ Public Class CitationTests
         Return String.Join(",", Regex.Matches(f.Code.Text, "<AU1>(.*?)</AU1>").Cast(Of Match).Select(Function(m) m.Groups(1).Value))
     End Function
 
-    Private Shared Sub SetRightClickedRow(ByVal cm As CiteManager, ByVal n As Integer)
-        GetType(CiteManager).GetField("nItemRightClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(cm, n)
-    End Sub
-
     <Fact>
     Public Sub InsertPutsMarkedAndSelectedReferencesInOneFieldAndNumbersIt()
         Dim cm As CiteManager = Numbered()
@@ -73,7 +69,7 @@ Public Class CitationTests
                       Host.App.Selection.Start = doc.Fields(2).Result.Start
                       Host.App.Selection.End = doc.Fields(2).Result.End
                       cm.clbDatabase.SetProperty(1, 4, 7)
-                      SetRightClickedRow(cm, 1)
+                      Host.SetRightClickedRow(cm, 1)
                       cm.SelectedFromDocumentSelectionToolStripMenuItem.PerformClick()
                       Assert.Equal("Roe", Authors(doc.Fields(1)))
                       Assert.Equal("Doe", Authors(doc.Fields(2)))
@@ -87,7 +83,7 @@ Public Class CitationTests
                       Assert.Equal(2, cm.clbDatabase.Items.Count)
                       Assert.DoesNotContain(cm.sDB.Cast(Of String), Function(s) s.Contains("<AU1>Roe</AU1>"))
                       cm.ListOnlyToolStripMenuItem.PerformClick()
-                      SetRightClickedRow(cm, 0)
+                      Host.SetRightClickedRow(cm, 0)
                       cm.FromBothToolStripMenuItem.PerformClick()
                       Assert.Equal(1, cm.clbDatabase.Items.Count)
                       Assert.Equal(1, doc.Fields.Count)

@@ -185,4 +185,9 @@ Friend Module Host
     Friend Sub Click(ByVal c As Control)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
     End Sub
+
+    ''' <summary>The row the user right-clicked last, which the list's menu items act on.</summary>
+    Friend Sub SetRightClickedRow(ByVal cm As CiteManager, ByVal n As Integer)
+        GetType(CiteManager).GetField("nItemRightClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(cm, n)
+    End Sub
 End Module

@@ -4,10 +4,6 @@ Imports System.Text.RegularExpressions
 
 Public Class ListTests
 
-    Private Shared Sub SetRightClickedRow(ByVal cm As CiteManager, ByVal n As Integer)
-        GetType(CiteManager).GetField("nItemRightClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(cm, n)
-    End Sub
-
     <Fact>
     Public Sub MergeKeepsTheEditedRecordAndPointsCitationsAtIt()
         Dim sPoe As String = Host.sRefDoe.Replace("<AU1>Doe</AU1>", "<AU1>Poe</AU1>").Replace("<Notes></Notes>", "<Notes>old note</Notes>")
@@ -16,9 +12,9 @@ Public Class ListTests
                       cm.AddRef2DBList(Host.sRefDoe)
                       cm.AddRef2DBList(sPoe)
                       cm.AddRef2DBList(Host.sRefRoe)
-                      SetRightClickedRow(cm, 1)
+                      Host.SetRightClickedRow(cm, 1)
                       cm.SelectToMergeToolStripMenuItem.PerformClick()
-                      SetRightClickedRow(cm, 0)
+                      Host.SetRightClickedRow(cm, 0)
                   End Sub)
         Host.AnswerNextDialog("Merge", Sub(f)
                                            Dim mr As MergeReference = f
@@ -58,7 +54,7 @@ Public Class ListTests
                       Dim nRoe As Integer = rows.FindIndex(Function(s) s.Contains("Roe"))
                       cm.ListOnlyToolStripMenuItem.PerformClick()
                       cm.clbDatabase.SetProperty(nRoe, 4, 7)
-                      SetRightClickedRow(cm, nOther + 1)
+                      Host.SetRightClickedRow(cm, nOther + 1)
                       cm.MoveSelectedHereToolStripMenuItem.PerformClick()
                       Dim nMoved As Integer = Enumerable.Range(0, cm.clbDatabase.Items.Count).First(Function(i) cm.clbDatabase.GetText(i).Contains("Roe"))
                       Assert.Contains("<Head>Methods</Head>", cm.sDB(nMoved))
