@@ -167,4 +167,27 @@ Public Class ListTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub ResourceFoldersAreListedAndAnItemsPathCopied()
+        Dim cm As CiteManager = Host.CiteManagerOn("text", "paper.docx")
+        Dim sPath As String = Host.App.ActiveDocument.Path
+        IO.Directory.CreateDirectory(IO.Path.Combine(sPath, "References"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(sPath, "Data"))
+        IO.File.WriteAllText(IO.Path.Combine(sPath, "References", "2009Doe.pdf"), "%PDF")
+        IO.File.WriteAllText(IO.Path.Combine(sPath, "References", "notes.txt"), "n")
+        IO.File.WriteAllText(IO.Path.Combine(sPath, "Data", "table.csv"), "1,2")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      Host.Click(cm.lblResourcesList)
+                      Dim root As TreeNode = cm.TreeView1.Nodes(0)
+                      Assert.Equal("(Root)" & sPath, root.Text)
+                      Dim names = root.Nodes.Cast(Of TreeNode).ToDictionary(Function(n) n.Text, Function(n) String.Join(",", n.Nodes.Cast(Of TreeNode).Select(Function(c) c.Text)))
+                      Assert.Equal("table.csv", names("Data"))
+                      Assert.Equal("notes.txt", names("References"))
+                      cm.TreeView1.SelectedNode = root.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = "Data").Nodes(0)
+                      Host.Click(cm.lblCopyPath)
+                      Assert.Equal(sPath & "\Data\table.csv", Clipboard.GetText())
+                  End Sub)
+    End Sub
+
 End Class

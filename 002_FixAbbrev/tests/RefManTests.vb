@@ -23,4 +23,34 @@ Public Class RefManTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub PdfViewKeepsHistoryAndStudyPathAndPmidSearchWork()
+        Host.PubmedSite()
+        Dim cm As CiteManager = Host.CiteManagerOn("text", "paper.docx")
+        Dim sRefs As String = IO.Path.Combine(Host.App.ActiveDocument.Path, "References")
+        IO.Directory.CreateDirectory(sRefs)
+        Host.OnUi(Sub()
+                      Dim a As ThisAddIn = Globals.ThisAddIn
+                      Dim rm As RefMan = a.TaskPaneRefMan.Control
+                      a.ShowPDF("C:\refs\first.pdf")
+                      Assert.True(a.TaskPaneRefMan.Visible)
+                      a.ShowPDF("C:\refs\second.pdf")
+                      Assert.Equal("second", rm.lblFileName.Text)
+                      Host.Click(rm.lblBack)
+                      Assert.Equal("first", rm.lblFileName.Text)
+                      Host.Click(rm.lblForward)
+                      Assert.Equal("second", rm.lblFileName.Text)
+                      Host.Click(rm.lblClose)
+                      Assert.Equal("...", rm.lblFileName.Text)
+                      a.ShowRefDet(Host.sRefDoe)
+                      GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rm.lblStudyName, {EventArgs.Empty})
+                      Assert.Equal(sRefs & "\2009Doe", Clipboard.GetText())
+                      a.TaskPanePubmed.Visible = True
+                      GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rm.lblPMID, {EventArgs.Empty})
+                      Dim pm As Pubmed = a.TaskPanePubmed.Control
+                      Assert.Equal("12345667", pm.tbSearchTerm.Text)
+                      Assert.StartsWith("found: 1", pm.rtbOutput.Text)
+                  End Sub)
+    End Sub
+
 End Class
