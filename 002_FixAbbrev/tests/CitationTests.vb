@@ -224,4 +224,26 @@ Public Class CitationTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ImportFormatIsDesignedAndTestedOnTheSelectedField()
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{" & sEndNote & "||(Doe, 2009)}}.")
+        Dim sResults As String = ""
+        Host.AnswerNextDialog("Cancel", Sub(f)
+                                            Dim t As TestImportFormat = f
+                                            t.tbRegexes.Lines = {"EN", "<Cite>", "title", "book", "secondary-title", "issue", "pages", "Year|0", "Author|0", "authors", "author"}
+                                            t.btnTest.PerformClick()
+                                            Host.Click(t.lblNextCit)
+                                            sResults = String.Join("|", t.lbResults.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+                                        End Sub)
+        Host.OnUi(Sub()
+                      Host.App.Selection.Start = 2
+                      Host.App.Selection.End = 4
+                      Host.Click(cm.lblDesignImportFormat)
+                  End Sub)
+        Assert.Contains("FOUND", sResults)
+        Assert.Contains("|Title testing.|", sResults)
+        Assert.Contains("|Journal Name|", sResults)
+        Assert.Contains("|123-4|2009|Doe|", sResults)
+    End Sub
+
 End Class
