@@ -83,11 +83,13 @@ Public Class PubmedTests
     End Sub
 
     <Fact>
-    Public Sub BacktickQueriesTheSelectedOutputAndFontSizeRewritesIt()
+    Public Sub EnterSearchesBacktickQueriesTheSelectedOutputAndFontSizeRewritesIt()
         Dim pm As Pubmed = Host.PubmedOn("text")
         Host.OnUi(Sub()
                       pm.tbSearchTerm.Text = "11111111[PMID]"
-                      pm.tsbHere.PerformClick()
+                      Dim keyDown As Reflection.MethodInfo = GetType(Pubmed).GetMethod("tbSearchTerm_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                      keyDown.Invoke(pm, {pm.tbSearchTerm, New KeyEventArgs(Keys.Enter)})
+                      Assert.StartsWith("found: 1", pm.rtbOutput.Text)
                       pm.rtbOutput.Select(pm.rtbOutput.Text.IndexOf("Another"), 7)
                       Dim keyPress As Reflection.MethodInfo = GetType(Pubmed).GetMethod("rtbOutput_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
                       keyPress.Invoke(pm, {pm.rtbOutput, New KeyPressEventArgs("`"c)})
