@@ -188,11 +188,9 @@ Namespace Global.Microsoft.Office.Interop.Word
     ''' <summary>1-based, over the fields as they stand when it is made, so For Each survives Delete.</summary>
     Public Class Fields
         Implements IEnumerable
-        Private ReadOnly oRange As Range
         Private ReadOnly aFields As List(Of Field)
 
-        Friend Sub New(ByVal r As Range, ByVal list As List(Of Field))
-            oRange = r
+        Friend Sub New(ByVal list As List(Of Field))
             aFields = list
         End Sub
 
@@ -298,7 +296,7 @@ Namespace Global.Microsoft.Office.Interop.Word
                         If If(e > s, s <= f.Start AndAlso (f.Start < e OrElse f.Start = Document.Text.Length), f.Start <= s AndAlso s <= f.Finish) Then list.Add(f)
                     Next
                 End If
-                Return New Fields(Me, list)
+                Return New Fields(list)
             End Get
         End Property
 
@@ -438,8 +436,6 @@ Namespace Global.Microsoft.Office.Interop.Word
 
     Public Class Replacement
         Public Property Text As String = ""
-        Public Sub ClearFormatting()
-        End Sub
     End Class
 
     ''' <summary>Finds in the document's text from the selection on, selects the hit, and replaces one
@@ -538,12 +534,6 @@ Namespace Global.Microsoft.Office.Interop.Word
             Items.Add(p)
             Return p
         End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Items.Count
-            End Get
-        End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Items.ToArray().GetEnumerator()
