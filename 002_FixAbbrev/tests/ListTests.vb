@@ -63,6 +63,30 @@ Public Class ListTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub DraggedRowTakesTheHeadingItIsDroppedUnder()
+        Dim sRoeCardio As String = Host.sRefRoe.Replace("<Head>Other</Head>", "<Head>Cardio</Head>")
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & sRoeCardio & "</FSCite>||(1)}}.")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(sRoeCardio)
+                      cm.tsbHeadings.PerformClick()
+                      Dim rows = Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) cm.clbDatabase.GetText(i)).ToList()
+                      Dim nDoe As Integer = rows.FindIndex(Function(s) s.Contains("Doe"))
+                      cm.itemFromIndex = rows.FindIndex(Function(s) s.Contains("Roe"))
+                      Dim pt As Drawing.Point = cm.clbDatabase.PointToScreen(cm.clbDatabase.GetItemRectangle(nDoe).Location + New Drawing.Size(2, 2))
+                      Dim drag As New DragEventArgs(New DataObject(cm.clbDatabase.Items(cm.itemFromIndex)), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
+                      For Each sEvent As String In {"OnDragOver", "OnDragDrop"}
+                          GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cm.clbDatabase, {drag})
+                      Next
+                      Dim nRoe As Integer = Enumerable.Range(0, cm.clbDatabase.Items.Count).First(Function(i) cm.clbDatabase.GetText(i).Contains("Roe"))
+                      Assert.Equal("Other", cm.clbDatabase.GetText(nRoe - 1))
+                      Assert.Equal(rows.Count, cm.clbDatabase.Items.Count)
+                      Assert.Contains("<Head>Other</Head>", cm.sDB(nRoe))
+                      Assert.Contains("<Head>Other</Head>", Host.App.ActiveDocument.Fields(1).Code.Text)
+                  End Sub)
+    End Sub
+
     Private Shared Function Rows(ByVal cm As CiteManager) As String
         Return String.Join("|", Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) Regex.Match(cm.clbDatabase.GetText(i), "\[(.*?)\]").Groups(1).Value))
     End Function
@@ -149,6 +173,29 @@ Public Class ListTests
     End Sub
 
     <Fact>
+    Public Sub SettingsSavedToAFileLoadBack()
+        Dim cm As CiteManager = Host.CiteManagerOn("text")
+        Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "fixabbrev-" & Guid.NewGuid.ToString("N") & ".txt")
+        Dim sCitationFormat As String = Host.Settings.CitationFormat
+        Dim sImportFormat As String = Host.Settings.ImportFormat
+        ' The file dialog's one combo box that takes typing is its file name.
+        Dim typeName As Action(Of Form) = Sub(f) f.Controls.OfType(Of ComboBox).First(Function(cb) cb.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+        Host.AnswerNextDialog("Save", typeName)
+        Host.OnUi(Sub() cm.tsbSaveSettings.PerformClick())
+        Host.OnUi(Sub()
+                      Host.Settings.CitationFormat = "Other{x}"
+                      Host.Settings.ImportFormat = "Other{x}"
+                  End Sub)
+        Host.AnswerNextDialog("Open", typeName)
+        Host.OnUi(Sub()
+                      cm.tsbLoadSettings.PerformClick()
+                      Assert.Equal(sCitationFormat, Host.Settings.CitationFormat)
+                      Assert.Equal(sImportFormat, Host.Settings.ImportFormat)
+                      Assert.Equal(Regex.Matches(sCitationFormat, "(?:^|/)(.*?){").Cast(Of Match).Select(Function(m) m.Groups(1).Value), cm.cmbCitationFormat.Items.Cast(Of String))
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub UnsavedDocumentOrMissingDatabaseFileLeaveTheListAsItIs()
         Dim cm As CiteManager = Host.CiteManagerOn("text")
         Host.OnUi(Sub()
@@ -188,6 +235,24 @@ Public Class ListTests
                       Host.Click(cm.lblCopyPath)
                       Assert.Equal(sPath & "\Data\table.csv", Clipboard.GetText())
                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GetReferenceFileCopiesEachListedPdfIntoTheRefFolder()
+        Dim cm As CiteManager = Host.CiteManagerOn("text", "paper.docx")
+        Dim sPath As String = Host.App.ActiveDocument.Path
+        Dim sDeep As String = IO.Path.Combine(sPath, "downloads", "2009")
+        IO.Directory.CreateDirectory(sDeep)
+        IO.File.WriteAllText(IO.Path.Combine(sDeep, "2009Doe.pdf"), "%PDF doe")
+        IO.File.WriteAllText(IO.Path.Combine(sDeep, "2001Roe.pdf"), "%PDF roe")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                  End Sub)
+        Host.AnswerNextDialog("OK")
+        Host.OnUi(Sub() cm.GetReferenceFileToolStripMenuItem.PerformClick())
+        Assert.Equal("%PDF doe", IO.File.ReadAllText(IO.Path.Combine(sPath, "Ref", "2009Doe.pdf")))
+        Assert.Equal("%PDF roe", IO.File.ReadAllText(IO.Path.Combine(sPath, "Ref", "2001Roe.pdf")))
     End Sub
 
 End Class
