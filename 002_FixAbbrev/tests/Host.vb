@@ -186,6 +186,31 @@ Friend Module Host
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>Runs a with the modifiers in keys (Ctrl, Shift) held down, as Mono's X11 keyboard state
+    ''' records keys held; Control.ModifierKeys reads that state.</summary>
+    Friend Sub HoldKeys(ByVal keys As Keys, ByVal a As Action)
+        Dim oKeyboard As Object = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim aState As Byte() = oKeyboard.GetType().GetField("key_state_table", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oKeyboard)
+        Dim aHeld As New List(Of Integer)
+        If (keys And Keys.Control) <> 0 Then aHeld.Add(Keys.ControlKey)
+        If (keys And Keys.Shift) <> 0 Then aHeld.Add(Keys.ShiftKey)
+        For Each n As Integer In aHeld
+            aState(n) = &H80
+        Next
+        Try
+            a()
+        Finally
+            For Each n As Integer In aHeld
+                aState(n) = 0
+            Next
+        End Try
+    End Sub
+
+    ''' <summary>A key pressed in a control, its modifiers held.</summary>
+    Friend Sub Press(ByVal c As Control, ByVal keyData As Keys)
+        HoldKeys(keyData, Sub() GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New KeyEventArgs(keyData)}))
+    End Sub
+
     ''' <summary>The row the user right-clicked last, which the list's menu items act on.</summary>
     Friend Sub SetRightClickedRow(ByVal cm As CiteManager, ByVal n As Integer)
         GetType(CiteManager).GetField("nItemRightClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(cm, n)

@@ -127,7 +127,7 @@ Public Class ListTests
     End Sub
 
     <Fact>
-    Public Sub RowHeightAndMarkingAllAndNone()
+    Public Sub RowHeightAndMarkingByClickAllAndNone()
         Dim cm As CiteManager = Host.CiteManagerOn("text")
         Host.OnUi(Sub()
                       cm.AddRef2DBList(Host.sRefRoe)
@@ -143,6 +143,19 @@ Public Class ListTests
                       cm.NoneToolStripMenuItem.PerformClick()
                       Assert.Equal(0, cm.clbDatabase.GetProperty(1, 4))
                       Assert.Equal("", cm.sSelectedList)
+                      ' A click selects its row, then the list's MouseDown reads the keys held.
+                      cm.AddRef2DBList(Host.sRefDoe.Replace("2009", "2015").Replace("Doe", "Zed"))
+                      Dim clickRow As Action(Of Integer, Keys) = Sub(n, keys)
+                                                                     cm.clbDatabase.SelectedIndex = n
+                                                                     Dim r As Drawing.Rectangle = cm.clbDatabase.GetItemRectangle(n)
+                                                                     Host.HoldKeys(keys, Sub() GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cm.clbDatabase, {New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)}))
+                                                                 End Sub
+                      clickRow(0, Keys.Control)
+                      Assert.Equal(7, cm.clbDatabase.GetProperty(0, 4))
+                      clickRow(0, Keys.Control)
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(0, 4))
+                      clickRow(2, Keys.Shift)
+                      Assert.Equal({7, 7, 7}, Enumerable.Range(0, 3).Select(Function(i) CInt(cm.clbDatabase.GetProperty(i, 4))))
                   End Sub)
     End Sub
 

@@ -100,4 +100,21 @@ Public Class PubmedTests
                   End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CtrlShortcutsAddAndDropSearchTagsOnlyWithCtrlHeld()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.OnUi(Sub()
+                      pm.tbSearchTerm.Text = "doe jd[AU]"
+                      Host.Press(pm.tbSearchTerm, Keys.T)
+                      Assert.Equal("doe jd[AU]", pm.tbSearchTerm.Text)
+                      Host.Press(pm.tbSearchTerm, Keys.Control Or Keys.T)
+                      Assert.Equal("doe jd[AU] AND [TI]", pm.tbSearchTerm.Text)
+                      Assert.Equal(15, pm.tbSearchTerm.SelectionStart)
+                      Host.Press(pm.tbSearchTerm, Keys.Control Or Keys.Z)
+                      Assert.Equal("doe jd[AU]", pm.tbSearchTerm.Text)
+                      Host.Press(pm.tbSearchTerm, Keys.Control Or Keys.X)
+                      Assert.Equal("", pm.tbSearchTerm.Text)
+                  End Sub)
+    End Sub
+
 End Class

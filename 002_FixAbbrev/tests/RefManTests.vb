@@ -14,6 +14,7 @@ Public Class RefManTests
                       cm.clbDatabase.SelectedIndex = 0
                       Assert.Equal("Title testing.", rm.rtbTI.Text)
                       Assert.Equal("12345667", rm.lblPMID.Text)
+                      Assert.Equal("Doe J.Title testing.Journal Name.22;2009:123-4", rm.rtbFormatted.Text)
                       rm.rtbTI.Text = "Edited title."
                       Host.Click(rm.lblAU1)
                       Assert.Equal("[2009 Doe] Edited title.", cm.clbDatabase.GetText(0))
@@ -50,6 +51,13 @@ Public Class RefManTests
                       Dim pm As Pubmed = a.TaskPanePubmed.Control
                       Assert.Equal("12345667", pm.tbSearchTerm.Text)
                       Assert.StartsWith("found: 1", pm.rtbOutput.Text)
+                      ' Pasting with Ctrl+V first rewrites the clipboard: one author a line, a title on one line.
+                      Clipboard.SetText("Doe J, Roe A")
+                      Host.Press(rm.rtbAUs, Keys.Control Or Keys.V)
+                      Assert.Equal("Doe J," & vbNewLine & "Roe A", Clipboard.GetText())
+                      Clipboard.SetText("A title" & vbCrLf & "on two lines")
+                      Host.Press(rm.rtbTI, Keys.Control Or Keys.V)
+                      Assert.Equal("A titleon two lines", Clipboard.GetText())
                   End Sub)
     End Sub
 
