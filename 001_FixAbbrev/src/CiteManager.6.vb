@@ -517,7 +517,7 @@ Partial Public Class CiteManager
                         ' Text before the first <MedCite is dropped. The field is rebuilt from its
                         ' own header with each piece re-prefixed by <MedCite, and it is written
                         ' back only when some piece matched.
-                        newCiteRef = System.Text.RegularExpressions.Regex.Match(newCiteRef, "(<MedCite.*)").Groups(1).Value
+                        newCiteRef = System.Text.RegularExpressions.Regex.Match(newCiteRef, "(<MedCite.*</MedCite>)").Groups(1).Value
                         sSeparateReferences = System.Text.RegularExpressions.Regex.Split(newCiteRef, "<MedCite")
 
                         For Each sSeparateReference In sSeparateReferences  ' for each ref in the reference field
@@ -598,7 +598,7 @@ Partial Public Class CiteManager
                     newCiteRef = field.Code.Text
 
                     If System.Text.RegularExpressions.Regex.IsMatch(newCiteRef, "FS.CITE") AndAlso System.Text.RegularExpressions.Regex.IsMatch(newCiteRef, "<MedCite") Then
-                        newCiteRef = System.Text.RegularExpressions.Regex.Match(newCiteRef, "(<MedCite.*)").Groups(1).Value
+                        newCiteRef = System.Text.RegularExpressions.Regex.Match(newCiteRef, "(<MedCite.*</MedCite>)").Groups(1).Value
                         sSeparateReferences = System.Text.RegularExpressions.Regex.Split(newCiteRef, "<MedCite")
 
                         For Each sSeparateReference In sSeparateReferences  ' for each ref in the reference field

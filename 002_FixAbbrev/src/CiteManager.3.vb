@@ -124,7 +124,7 @@ Partial Public Class CiteManager
                     sLine = jFld.Code.Text
                     If Regex.IsMatch(sLine, sCITE & ".CITE") Then
                         If Regex.IsMatch(sLine, "<MedCite") Then
-                            sLine = Regex.Match(sLine, "(<MedCite.*)").Groups(1).Value
+                            sLine = Regex.Match(sLine, "(<MedCite.*</MedCite>)").Groups(1).Value
                             For Each sRef As String In Regex.Split(sLine, "<MedCite")
                                 If sRef <> "" Then
                                     ' A return of -1 means no entry. Otherwise sDB(iref) replaces

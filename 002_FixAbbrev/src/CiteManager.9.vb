@@ -431,7 +431,7 @@ Partial Public Class CiteManager
                         If Regex.IsMatch(ZZZ, "<MedCite") Then 'earlier version
                             ' Text before the first <MedCite is dropped; the field is rebuilt from
                             ' the fixed header plus each entry in the original order.
-                            ZZZ = Regex.Match(ZZZ, "(<MedCite.*)").Groups(1).Value ' if medcite is absent just skip
+                            ZZZ = Regex.Match(ZZZ, "(<MedCite.*</MedCite>)").Groups(1).Value ' if medcite is absent just skip
                             ' Split removes the <MedCite marker and leaves an empty first piece,
                             ' which the loop skips before putting the marker back.
                             a = Regex.Split(ZZZ, "<MedCite")
@@ -495,7 +495,7 @@ Partial Public Class CiteManager
                     If Regex.IsMatch(ZZZ, "FS.CITE") Then
 
                         If Regex.IsMatch(ZZZ, "<MedCite") Then 'earlier version
-                            ZZZ = Regex.Match(ZZZ, "(<MedCite.*)").Groups(1).Value ' if medcite is absent just skip
+                            ZZZ = Regex.Match(ZZZ, "(<MedCite.*</MedCite>)").Groups(1).Value ' if medcite is absent just skip
                             a = Regex.Split(ZZZ, "<MedCite")
                             For Each sCite In a
                                 If sCite <> "" Then

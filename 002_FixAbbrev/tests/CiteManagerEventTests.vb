@@ -61,9 +61,12 @@ Public Class CiteManagerEventTests
     Public Sub GetReferencesFromDocumentFillsTheList()
         Dim cm As CiteManager = Host.CiteManagerOn("See {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & Host.sRefRoe & "</FSCite>||(1,2)}}.")
         Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
                       cm.GetReferencesFromDocumentToolStripMenuItem.PerformClick()
                       Assert.Equal(2, cm.clbDatabase.Items.Count)
-                      Assert.Contains("Doe", cm.clbDatabase.GetText(0) & cm.clbDatabase.GetText(1))
+                      Assert.Contains("Roe", cm.clbDatabase.GetText(1))
+                      ' The listed record is written back into the field, the new one kept as it was.
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", Host.App.ActiveDocument.Fields(1).Code.Text)
                   End Sub)
     End Sub
 

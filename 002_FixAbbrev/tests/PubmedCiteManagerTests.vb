@@ -33,13 +33,17 @@ Public Class PubmedCiteManagerTests
 
     <Fact>
     Public Sub MarkedReferencesAreUpdatedFromPubmed()
-        Dim cm As CiteManager = BothPanes("text").Item2
+        Dim sOld As String = Host.sRefDoe.Replace("Title testing.", "Old title.")
+        Dim cm As CiteManager = BothPanes("A {{ ADDIN FS.CITE <FSCite>" & sOld & Host.sRefRoe & "</FSCite>||(1,2)}}.").Item2
         Host.OnUi(Sub()
-                      cm.AddRef2DBList(Host.sRefDoe.Replace("Title testing.", "Old title."))
+                      cm.AddRef2DBList(sOld)
                       cm.UpdateReferenceFromPubmedToolStripMenuItem.PerformClick()
                   End Sub)
         Host.WaitFor(Function() cm.sDB(0).Contains("<TI>Title testing.</TI>"))
-        Host.OnUi(Sub() Assert.Contains("Title testing.", cm.clbDatabase.GetText(0)))
+        Host.OnUi(Sub()
+                      Assert.Contains("Title testing.", cm.clbDatabase.GetText(0))
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", Host.App.ActiveDocument.Fields(1).Code.Text)
+                  End Sub)
     End Sub
 
     <Fact>
@@ -101,6 +105,28 @@ Public Class PubmedCiteManagerTests
         Host.OnUi(Sub()
                       Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<PMID>12345667</PMID>"))
                       Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<PMID>11111111</PMID>"))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ImportedLineNamingAListRowUpdatesItAndItsCitations()
+        Dim sOld As String = Host.sRefDoe.Replace("Title testing.", "Old title.")
+        Dim cm As CiteManager = BothPanes("A {{ ADDIN FS.CITE <FSCite>" & sOld & Host.sRefRoe & "</FSCite>||(1,2)}}.").Item2
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(sOld)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                  End Sub)
+        Host.AnswerNextDialog("Accept", Sub(f)
+                                            Dim irl As ImportReferenceList = f
+                                            irl.tbRefs.Text = "<T>[2009 Doe] Old title</T><PG>123-4</PG><VO>22</VO><YR>2009</YR>"
+                                            irl.btnToList.PerformClick()
+                                            irl.btnCheckPubmed.PerformClick()
+                                        End Sub)
+        Host.OnUi(Sub() cm.ImportListbetaToolStripMenuItem.PerformClick())
+        Host.WaitFor(Function() cm.sDB(0).Contains("<TI>Title testing.</TI>"))
+        Host.OnUi(Sub()
+                      Assert.Equal(2, cm.clbDatabase.Items.Count)
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", Host.App.ActiveDocument.Fields(1).Code.Text)
                   End Sub)
     End Sub
 
