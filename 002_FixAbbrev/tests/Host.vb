@@ -181,9 +181,15 @@ Friend Module Host
         End While
     End Sub
 
+    ''' <summary>Raises a control's event as the control itself does, through its protected On... method
+    ''' (overrides included), for input a test cannot make: a key, a mouse press, a drag.</summary>
+    Friend Sub Raise(ByVal c As Control, ByVal sOnEvent As String, ByVal e As EventArgs)
+        GetType(Control).GetMethod(sOnEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
+    End Sub
+
     ''' <summary>A click on a control that has no PerformClick, such as a label used as a link.</summary>
     Friend Sub Click(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        Raise(c, "OnClick", EventArgs.Empty)
     End Sub
 
     ''' <summary>Runs a with the modifiers in keys (Ctrl, Shift) held down, as Mono's X11 keyboard state
@@ -208,7 +214,7 @@ Friend Module Host
 
     ''' <summary>A key pressed in a control, its modifiers held.</summary>
     Friend Sub Press(ByVal c As Control, ByVal keyData As Keys)
-        HoldKeys(keyData, Sub() GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New KeyEventArgs(keyData)}))
+        HoldKeys(keyData, Sub() Raise(c, "OnKeyDown", New KeyEventArgs(keyData)))
     End Sub
 
     ''' <summary>The row the user right-clicked last, which the list's menu items act on.</summary>

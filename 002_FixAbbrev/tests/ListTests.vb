@@ -40,7 +40,7 @@ Public Class ListTests
                       cm.AddRef2DBList(Host.sRefDoe)
                       cm.AddRef2DBList(sRoeCardio)
                       cm.tsbHeadings.PerformClick()
-                      Dim rows = Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) cm.clbDatabase.GetText(i)).ToList()
+                      Dim rows As List(Of String) = RowTexts(cm)
                       Dim nOther As Integer = rows.IndexOf("Other")
                       Assert.True(nOther >= 0, String.Join("|", rows))
                       cm.clbDatabase.SelectedIndex = nOther
@@ -56,7 +56,7 @@ Public Class ListTests
                       cm.clbDatabase.SetProperty(nRoe, 4, 7)
                       Host.SetRightClickedRow(cm, nOther + 1)
                       cm.MoveSelectedHereToolStripMenuItem.PerformClick()
-                      Dim nMoved As Integer = Enumerable.Range(0, cm.clbDatabase.Items.Count).First(Function(i) cm.clbDatabase.GetText(i).Contains("Roe"))
+                      Dim nMoved As Integer = RowTexts(cm).FindIndex(Function(s) s.Contains("Roe"))
                       Assert.Contains("<Head>Methods</Head>", cm.sDB(nMoved))
                       Assert.Contains("<Head>Methods</Head>", doc.Fields(2).Code.Text)
                       Assert.Equal(1, Regex.Matches(doc.Fields(2).Code.Text, "</FSCite>").Count)
@@ -71,15 +71,15 @@ Public Class ListTests
                       cm.AddRef2DBList(Host.sRefDoe)
                       cm.AddRef2DBList(sRoeCardio)
                       cm.tsbHeadings.PerformClick()
-                      Dim rows = Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) cm.clbDatabase.GetText(i)).ToList()
+                      Dim rows As List(Of String) = RowTexts(cm)
                       Dim nDoe As Integer = rows.FindIndex(Function(s) s.Contains("Doe"))
                       cm.itemFromIndex = rows.FindIndex(Function(s) s.Contains("Roe"))
                       Dim pt As Drawing.Point = cm.clbDatabase.PointToScreen(cm.clbDatabase.GetItemRectangle(nDoe).Location + New Drawing.Size(2, 2))
                       Dim drag As New DragEventArgs(New DataObject(cm.clbDatabase.Items(cm.itemFromIndex)), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
                       For Each sEvent As String In {"OnDragOver", "OnDragDrop"}
-                          GetType(Control).GetMethod(sEvent, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cm.clbDatabase, {drag})
+                          Host.Raise(cm.clbDatabase, sEvent, drag)
                       Next
-                      Dim nRoe As Integer = Enumerable.Range(0, cm.clbDatabase.Items.Count).First(Function(i) cm.clbDatabase.GetText(i).Contains("Roe"))
+                      Dim nRoe As Integer = RowTexts(cm).FindIndex(Function(s) s.Contains("Roe"))
                       Assert.Equal("Other", cm.clbDatabase.GetText(nRoe - 1))
                       Assert.Equal(rows.Count, cm.clbDatabase.Items.Count)
                       Assert.Contains("<Head>Other</Head>", cm.sDB(nRoe))
@@ -87,8 +87,12 @@ Public Class ListTests
                   End Sub)
     End Sub
 
+    Private Shared Function RowTexts(ByVal cm As CiteManager) As List(Of String)
+        Return Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) cm.clbDatabase.GetText(i)).ToList()
+    End Function
+
     Private Shared Function Rows(ByVal cm As CiteManager) As String
-        Return String.Join("|", Enumerable.Range(0, cm.clbDatabase.Items.Count).Select(Function(i) Regex.Match(cm.clbDatabase.GetText(i), "\[(.*?)\]").Groups(1).Value))
+        Return String.Join("|", RowTexts(cm).Select(Function(s) Regex.Match(s, "\[(.*?)\]").Groups(1).Value))
     End Function
 
     <Fact>
@@ -115,7 +119,7 @@ Public Class ListTests
                       cm.AddRef2DBList(Host.sRefRoe)
                       cm.AddRef2DBList(Host.sRefDoe)
                       cm.tbCLBSearch.Text = "another roe"
-                      GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cm.tbCLBSearch, {New KeyPressEventArgs("e"c)})
+                      Host.Raise(cm.tbCLBSearch, "OnKeyPress", New KeyPressEventArgs("e"c))
                   End Sub)
         Host.WaitFor(Function() cm.clbDatabase.GetProperty(1, 6) = 1)
         Host.OnUi(Sub()
@@ -148,7 +152,7 @@ Public Class ListTests
                       Dim clickRow As Action(Of Integer, Keys) = Sub(n, keys)
                                                                      cm.clbDatabase.SelectedIndex = n
                                                                      Dim r As Drawing.Rectangle = cm.clbDatabase.GetItemRectangle(n)
-                                                                     Host.HoldKeys(keys, Sub() GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(cm.clbDatabase, {New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)}))
+                                                                     Host.HoldKeys(keys, Sub() Host.Raise(cm.clbDatabase, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)))
                                                                  End Sub
                       clickRow(0, Keys.Control)
                       Assert.Equal(7, cm.clbDatabase.GetProperty(0, 4))

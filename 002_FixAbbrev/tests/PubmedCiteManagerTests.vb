@@ -31,12 +31,14 @@ Public Class PubmedCiteManagerTests
                   End Sub)
     End Sub
 
+    ''' <summary>Doe's record with a title PubMed has since changed.</summary>
+    Private Shared ReadOnly sOldDoe As String = Host.sRefDoe.Replace("Title testing.", "Old title.")
+
     <Fact>
     Public Sub MarkedReferencesAreUpdatedFromPubmed()
-        Dim sOld As String = Host.sRefDoe.Replace("Title testing.", "Old title.")
-        Dim cm As CiteManager = BothPanes("A {{ ADDIN FS.CITE <FSCite>" & sOld & Host.sRefRoe & "</FSCite>||(1,2)}}.").Item2
+        Dim cm As CiteManager = BothPanes("A {{ ADDIN FS.CITE <FSCite>" & sOldDoe & Host.sRefRoe & "</FSCite>||(1,2)}}.").Item2
         Host.OnUi(Sub()
-                      cm.AddRef2DBList(sOld)
+                      cm.AddRef2DBList(sOldDoe)
                       cm.UpdateReferenceFromPubmedToolStripMenuItem.PerformClick()
                   End Sub)
         Host.WaitFor(Function() cm.sDB(0).Contains("<TI>Title testing.</TI>"))
@@ -110,10 +112,9 @@ Public Class PubmedCiteManagerTests
 
     <Fact>
     Public Sub ImportedLineNamingAListRowUpdatesItAndItsCitations()
-        Dim sOld As String = Host.sRefDoe.Replace("Title testing.", "Old title.")
-        Dim cm As CiteManager = BothPanes("A {{ ADDIN FS.CITE <FSCite>" & sOld & Host.sRefRoe & "</FSCite>||(1,2)}}.").Item2
+        Dim cm As CiteManager = BothPanes("A {{ ADDIN FS.CITE <FSCite>" & sOldDoe & Host.sRefRoe & "</FSCite>||(1,2)}}.").Item2
         Host.OnUi(Sub()
-                      cm.AddRef2DBList(sOld)
+                      cm.AddRef2DBList(sOldDoe)
                       cm.AddRef2DBList(Host.sRefRoe)
                   End Sub)
         Host.AnswerNextDialog("Accept", Sub(f)

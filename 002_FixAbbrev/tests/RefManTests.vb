@@ -44,10 +44,10 @@ Public Class RefManTests
                       Host.Click(rm.lblClose)
                       Assert.Equal("...", rm.lblFileName.Text)
                       a.ShowRefDet(Host.sRefDoe)
-                      GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rm.lblStudyName, {EventArgs.Empty})
+                      Host.Raise(rm.lblStudyName, "OnDoubleClick", EventArgs.Empty)
                       Assert.Equal(sRefs & "\2009Doe", Clipboard.GetText())
                       a.TaskPanePubmed.Visible = True
-                      GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rm.lblPMID, {EventArgs.Empty})
+                      Host.Raise(rm.lblPMID, "OnDoubleClick", EventArgs.Empty)
                       Dim pm As Pubmed = a.TaskPanePubmed.Control
                       Assert.Equal("12345667", pm.tbSearchTerm.Text)
                       Assert.StartsWith("found: 1", pm.rtbOutput.Text)
