@@ -87,12 +87,10 @@ Public Class PubmedTests
         Dim pm As Pubmed = Host.PubmedOn("text")
         Host.OnUi(Sub()
                       pm.tbSearchTerm.Text = "11111111[PMID]"
-                      Dim keyDown As Reflection.MethodInfo = GetType(Pubmed).GetMethod("tbSearchTerm_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                      keyDown.Invoke(pm, {pm.tbSearchTerm, New KeyEventArgs(Keys.Enter)})
+                      Host.Press(pm.tbSearchTerm, Keys.Enter)
                       Assert.StartsWith("found: 1", pm.rtbOutput.Text)
                       pm.rtbOutput.Select(pm.rtbOutput.Text.IndexOf("Another"), 7)
-                      Dim keyPress As Reflection.MethodInfo = GetType(Pubmed).GetMethod("rtbOutput_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                      keyPress.Invoke(pm, {pm.rtbOutput, New KeyPressEventArgs("`"c)})
+                      Host.Raise(pm.rtbOutput, "OnKeyPress", New KeyPressEventArgs("`"c))
                       Assert.Equal("11111111[PMID]|Another", pm.tbSearchTerm.Text)
                       pm.nudFontSize.Value = 30
                       Assert.Contains("\fs30", pm.rtbOutput.Rtf)
