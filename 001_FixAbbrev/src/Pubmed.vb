@@ -134,6 +134,7 @@ Public Class Pubmed
         'process refs
         sList = ""
         Dim nCount As Integer = 0, nTotalCount As Integer
+        nRefs = 0
         ' A | in the search term splits it into separate queries. They are fetched in turn, and
         ' their counts are added for the "found" line.
         If InStr(sTemp, "|") Then
@@ -205,7 +206,6 @@ Public Class Pubmed
             Dim nAu As Integer = 0
             Dim sAUs(50) As String  'split au string into au1...
 
-            nRefs = 0
             For Each sMatch In sMatches
                 ' The key is the leading word, so "PMID- " gives PMID. A line with no key is blank
                 ' and ends a record.
@@ -225,7 +225,7 @@ Public Class Pubmed
                             nCount = nCount + 1
                             ' sFAU fills {AU1}, and sAU1 fills {AU}. sAU1 holds all full author
                             ' names joined by commas.
-                            sOutput = sOutput & fOUTPUT(sFAU, sAU1, sTI, sAB, sSO, sPST, sPMID, sYR) & vbCrLF
+                            sOutput = sOutput & fOUTPUT(sFAU, sAU1, sTI, sAB, sSO, sPST, sPMID, sYR, sTA, sVO, sPages) & vbCrLF
                             sTemp = AddRef(sFAU, sYR, sAUs, nAu, sTI, sTA, sVO, sPages, sPMID, sAB, sPST, nRefs) & "(" & nRefs & ")" & vbCrLF
                             sPMID = "" : sFAU = "" : sSO = "" : sAU1 = ""
                             nAu = 0
@@ -387,10 +387,11 @@ Public Class Pubmed
     ''' before values go in. Runs of capitals get braces, a lowercase b or i before a brace makes
     ''' that field bold or italic, | makes a paragraph and &gt; makes a tab. Plain capitals such as
     ''' {A} still show as letters, because braces only group text in RTF. Only AU1, AU, AB, PMID,
-    ''' YR, SO and TI are filled in; other codes stay as text.
+    ''' YR, SO, TI, JN, VO and PG are filled in; other codes stay as text.
     ''' </summary>
     Public Function fOUTPUT(ByRef sAU1 As String, ByRef sAU As String, ByRef sTI As String, ByRef sAB As String, _
-    ByRef sSO As String, ByRef sPST As String, ByRef sPMID As String, ByRef sYR As String) As String
+    ByRef sSO As String, ByRef sPST As String, ByRef sPMID As String, ByRef sYR As String, _
+    ByRef sJN As String, ByRef sVO As String, ByRef sPG As String) As String
         'implement pubmed output format
         'first remove extra stuff from pubmed results
 
@@ -424,6 +425,9 @@ Public Class Pubmed
         sTemp = Regex.Replace(sTemp, "{YR}", sYR)
         sTemp = Regex.Replace(sTemp, "{SO}", sSO)
         sTemp = Regex.Replace(sTemp, "{TI}", sTI)
+        sTemp = Regex.Replace(sTemp, "{JN}", sJN)
+        sTemp = Regex.Replace(sTemp, "{VO}", sVO)
+        sTemp = Regex.Replace(sTemp, "{PG}", sPG)
 
         fOUTPUT = sTemp
 

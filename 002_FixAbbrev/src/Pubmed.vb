@@ -111,6 +111,7 @@ Public Class Pubmed
         Dim sText As String = ""
         Dim nCount As Integer = 0
         Dim nIndex As Integer = 0
+        nRefs = 0
         ' Each "|"-separated part is a separate query, and the reported count is the sum over all
         ' parts.
         If InStr(sST, "|") Then
@@ -173,7 +174,6 @@ Public Class Pubmed
             Dim sAB As String = ""
             Dim sYY As String = ""
             Dim sText As String = ""
-            nRefs = 0
             For Each sLine As String In sLines
                 ' The tag is the leading run of word characters. A line that starts with a
                 ' non-word character or is blank gives "", and that closes the current record only
@@ -183,13 +183,13 @@ Public Class Pubmed
                     Case ""
                         If sPMID <> "" Then
                             nRefs += 1
-                            ' nRefs restarts at 0 for each criterion. The cap of 1000 matches
+                            ' nRefs starts at 0 once per search, in GetPubmed. The cap of 1000 matches
                             ' sRefs, whose slots run 0 to 1000. Records fill slots 1 and up.
                             If nRefs > 1000 Then MsgBox("Restart") : Return "error"
 
                             nCount += 1
 
-                            sText = sText & fOUTPUT(sAU1, sAUlist, sTI, sAB, sSO, sPST, sPMID, sYY) & vbCrLF
+                            sText = sText & fOUTPUT(sAU1, sAUlist, sTI, sAB, sSO, sPST, sPMID, sYY, sTA, sVO, sPG) & vbCrLF
 
                             Dim sRefLine As String = AddRef(sAU1, sYY, sAUs, nAU, sTI, sTA, sVO, sPG, sPMID, sAB, sPST, nRefs) & "(" & nRefs & ")" & vbCrLF
 
@@ -333,7 +333,8 @@ Public Class Pubmed
     End Function
 
     Function fOUTPUT(ByRef sAU1 As String, ByRef sAU As String, ByRef sTI As String, ByRef sAB As String, _
-                            ByRef sSO As String, ByRef sPST As String, ByRef sPMID As String, ByRef sYR As String) As String
+                            ByRef sSO As String, ByRef sPST As String, ByRef sPMID As String, ByRef sYR As String, _
+                            ByRef sJN As String, ByRef sVO As String, ByRef sPG As String) As String
         If sPST = "aheadofprint" Then sSO = sSO & " (online-in press)"
         Dim sformat As String = cmbOutput.Text
         ' The order matters. Field codes are braced first so a lowercase prefix can be found. The
@@ -351,6 +352,9 @@ Public Class Pubmed
         sformat = Regex.Replace(sformat, "{YR}", sYR)
         sformat = Regex.Replace(sformat, "{SO}", sSO)
         sformat = Regex.Replace(sformat, "{TI}", sTI)
+        sformat = Regex.Replace(sformat, "{JN}", sJN)
+        sformat = Regex.Replace(sformat, "{VO}", sVO)
+        sformat = Regex.Replace(sformat, "{PG}", sPG)
         Return sformat
     End Function
     Private Sub rtbOutput_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles rtbOutput.KeyPress

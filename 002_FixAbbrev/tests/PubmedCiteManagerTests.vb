@@ -16,17 +16,18 @@ Public Class PubmedCiteManagerTests
         Dim pm As Pubmed = panes.Item1, cm As CiteManager = panes.Item2
         Host.OnUi(Sub()
                       pm.cmbOutput.Text = "PMID TI"
-                      pm.tbSearchTerm.Text = "mood[ti]"
+                      pm.tbSearchTerm.Text = "mood[ti]|heart j[journal]"
                       pm.tsbHere.PerformClick()
                       Dim n As Integer = pm.rtbOutput.Text.IndexOf(vbLf) + 1
                       pm.rtbOutput.Select(n, pm.rtbOutput.TextLength - n)
                       cm.tsbPMID.PerformClick()
-                      Assert.Equal(2, cm.clbDatabase.Items.Count)
+                      Assert.Equal(4, cm.clbDatabase.Items.Count)
                       Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<PMID>99999999</PMID>"))
+                      Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<PMID>22222223</PMID>"))
                       Assert.Equal(0, pm.rtbOutput.SelectionLength)
                       Clipboard.SetText("http://www.ncbi.nlm.nih.gov/pubmed/11111111")
                       cm.tsbPMID.PerformClick()
-                      Assert.Equal(3, cm.clbDatabase.Items.Count)
+                      Assert.Equal(5, cm.clbDatabase.Items.Count)
                       Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<AU1>Roe</AU1><YR>2001</YR>") AndAlso s.Contains("<TI>Another study.</TI>"))
                   End Sub)
     End Sub
@@ -43,7 +44,8 @@ Public Class PubmedCiteManagerTests
                   End Sub)
         Host.WaitFor(Function() cm.sDB(0).Contains("<TI>Title testing.</TI>"))
         Host.OnUi(Sub()
-                      Assert.Contains("Title testing.", cm.clbDatabase.GetText(0))
+                      Assert.Equal("[2009 Doe] Title testing.", cm.clbDatabase.GetText(0))
+                      Assert.StartsWith(" ADDIN FS.CITE <FSCite><MedCite><AU1>Doe</AU1>", Host.App.ActiveDocument.Fields(1).Code.Text)
                       Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", Host.App.ActiveDocument.Fields(1).Code.Text)
                   End Sub)
     End Sub

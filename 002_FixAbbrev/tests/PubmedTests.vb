@@ -68,6 +68,17 @@ Public Class PubmedTests
     End Sub
 
     <Fact>
+    Public Sub CvTemplateFillsJournalVolumeAndPages()
+        Dim pm As Pubmed = Host.PubmedOn("text")
+        Host.OnUi(Sub()
+                      Host.Click(pm.lblCV)
+                      pm.tbSearchTerm.Text = "11111111[PMID]"
+                      pm.tsbHere.PerformClick()
+                      Assert.Contains("Roe, Alice Another study. Other J 3 2001 5-9", pm.rtbOutput.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub OutputTemplatesAreEditedInTheFormatList()
         Dim pm As Pubmed = Host.PubmedOn("text")
         Host.AnswerNextDialog("OK", Sub(f) CType(f, FormatList).tbList.Text = "YR bAU1 TI" & vbCrLf & "PMID iTI")
