@@ -25,6 +25,7 @@ Partial Public Class CiteManager
             spath = ""
             sFullPath = ""
             GetPDFandFolderPath(spath, sFullPath) 'path to PDF folder
+            If sFullPath = "" Then Exit Sub
             Dim bFlag As Boolean
             bFlag = False
 

@@ -178,6 +178,7 @@ Partial Public Class CiteManager
 
                     End If
                 Next
+                Me.Invoke(ooCompleteCheckingUpdate)
             Catch ex As Exception
                 MyLog("Error...CheckPubmedForUpdate")
             End Try
@@ -482,8 +483,8 @@ Partial Public Class CiteManager
         Try
             For i = 0 To clbDatabase.Items.Count - 1
                 If clbDatabase.GetProperty(i, 4) = 6 Then
-                    MergeReference(i, nItemRightClick, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
                     clbDatabase.SetProperty(i, 4, 0)
+                    MergeReference(i, nItemRightClick, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
                     Exit For
                 End If
             Next

@@ -148,9 +148,9 @@ Partial Public Class CiteManager
                         If Not IsNothing(.Code.Text) Then
                             .Code.Text = Regex.Replace(.Code.Text, "<Head>" & sOldHeading & "</Head>", _
                               "<Head>" & tbEditHeading.Text & "</Head>")
-                            ' Field codes with an empty <Head></Head> belong to the "Other" group,
-                            ' so renaming "Other" also fills in those empty tags.
-                            If sOldHeading = "Other" Then
+                            ' Field codes with an empty <Head></Head> belong to the "Unclassified" group,
+                            ' so renaming "Unclassified" also fills in those empty tags.
+                            If sOldHeading = "Unclassified" Then
                                 .Code.Text = Regex.Replace(.Code.Text, "<Head></Head>", _
                                   "<Head>" & tbEditHeading.Text & "</Head>")
                             End If
@@ -296,6 +296,7 @@ Partial Public Class CiteManager
                 End If
                 sIn = sReader.ReadLine
             End While
+            sReader.Close()
 
         Catch ex As Exception
             MyLog("Error...tsbFixJournaNames_Click")

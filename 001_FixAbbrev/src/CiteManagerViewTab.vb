@@ -517,7 +517,7 @@ Partial Public Class CiteManager
                             End If
                         End If
                     Next
-                    clbDatabase.SelectedIndex = itemTargetIndex
+                    clbDatabase.SelectedIndex = itemTargetIndex - nIncrement
                 Catch ex As System.Exception
                     MyLog("Error...MergeReference_1")
                 Finally

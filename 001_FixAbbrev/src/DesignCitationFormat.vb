@@ -43,7 +43,7 @@ Public Class DesignCitationFormat
 
             ' The minimal RTF header lets the "\b" and similar toggles from the template render in
             ' the preview.
-            rtbExample.Rtf = "{\rtf1\ansi\plain" & FormattedRef() & "}"
+            rtbExample.Rtf = "{\rtf1\ansi\plain " & FormattedRef() & "}"
         End If
     End Sub
     Private Sub lblEditCitationFormat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblAddCitationFormat.Click
@@ -120,11 +120,11 @@ Public Class DesignCitationFormat
             End If
         Next
 
-        If cmbCitationFormat.SelectedIndex > 0 Then cmbCitationFormat.SelectedIndex = 0
+        If cmbCitationFormat.SelectedIndex < 0 AndAlso cmbCitationFormat.Items.Count > 0 Then cmbCitationFormat.SelectedIndex = 0
     End Sub
 
     Private Sub tbCitationFormat_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbCitationFormat.TextChanged
-        rtbExample.Rtf = "{\rtf1\ansi\plain" & FormattedRef() & "}"
+        rtbExample.Rtf = "{\rtf1\ansi\plain " & FormattedRef() & "}"
     End Sub
 
     Public Function FormattedRef() As String

@@ -224,7 +224,7 @@ Public Class RefMan
                             End If
                             nsYR = Regex.Match(sFullRef, "<YR>(.*)</YR>").Groups(1).Value
                             nsTI = Regex.Match(sFullRef, "<TI>(.*)</TI>").Groups(1).Value
-                            ' Matching uses the field values kept from the last load, not the
+                            ' Matching uses the values kept from the last load or save, not the
                             ' edited boxes, so a reference is still found after its author, year
                             ' or title has been changed here.
                             If nsYR = sYR And nsAU1 = sAU1 And nsTI = sTI Then
@@ -246,6 +246,10 @@ Public Class RefMan
                 End If
             Next
         End If
+        ' The fields now hold the saved values, so the next edit finds them by these.
+        Me.sAU1 = rtbAU1.Text
+        Me.sYR = rtbYR.Text
+        Me.sTI = rtbTI.Text
         lblAU1.BackColor = Color.AntiqueWhite
     End Sub
 

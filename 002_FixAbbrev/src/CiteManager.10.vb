@@ -174,6 +174,7 @@ Partial Public Class CiteManager
                         End If
                     End If
                 Next
+                Me.Invoke(ooCompleteCheckingUpdate)
             Catch ex As Exception
                 MyLog("Error...CheckPubmedForUpdate")
             End Try
@@ -483,10 +484,10 @@ getout:
         Dim nItem As Integer
         Try
             For nItem = 0 To clbDatabase.Items.Count - 1
-                ' The first item marked 6 is merged into the right-clicked item and then cleared.
+                ' The first item marked 6 is cleared and then merged into the right-clicked item.
                 If clbDatabase.GetProperty(nItem, 4) = 6 Then
-                    Me.MergeReference(nItem, nItemRightClick, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
                     clbDatabase.SetProperty(nItem, 4, 0)
+                    Me.MergeReference(nItem, nItemRightClick, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
                     Exit For
                 End If
             Next

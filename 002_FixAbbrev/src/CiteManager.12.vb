@@ -187,7 +187,7 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
                                 End If
                         End If
                     Next
-                    clbDatabase.SelectedIndex = itemtoindex
+                    clbDatabase.SelectedIndex = itemtoindex - i
                 Catch ex As Exception
                     MyLog("Error...MergeReference_1")
                 Finally
@@ -317,9 +317,9 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
                 For Each wc In doc.Fields
                     If Not IsNothing(wc.Code.Text) Then
                         wc.Code.Text = Regex.Replace(wc.Code.Text, "<Head>" + sCurrentHeading + "</Head>", "<Head>" + tbEditHeading.Text + "</Head>")
-                        ' Citations with an empty <Head> are treated as belonging to "Other" and
+                        ' Citations with an empty <Head> are treated as belonging to "Unclassified" and
                         ' are renamed along with it.
-                        If sCurrentHeading = "Other" Then wc.Code.Text = Regex.Replace(wc.Code.Text, "<Head></Head>", "<Head>" + tbEditHeading.Text + "</Head>")
+                        If sCurrentHeading = "Unclassified" Then wc.Code.Text = Regex.Replace(wc.Code.Text, "<Head></Head>", "<Head>" + tbEditHeading.Text + "</Head>")
                     End If
                 Next
             End If

@@ -308,7 +308,7 @@ Partial Public Class CiteManager
                                 aFieldRef(k) = Regex.Replace(aFieldRef(k), "<|>", "")
                                 FixsFieldRef(aFieldRef(k), sCitationType)
                                 sFieldRtf = FormattedTotalRefInText(aFieldRef(k)) 'get the rtf text, ready for placing
-                                sFieldRtf = "{\rtf1\ansi\plain" + sFieldRtf + "}"
+                                sFieldRtf = "{\rtf1\ansi\plain " + sFieldRtf + "}"
                                 ' The RTF reaches the document through the clipboard, so this
                                 ' replaces whatever the user had copied.
                                 Clipboard.SetData(DataFormats.Rtf, sFieldRtf)
@@ -348,7 +348,7 @@ Partial Public Class CiteManager
                                 Next
                                 FixsFieldRef(aFieldRef(k), sCitationType)
                                 sFieldRtf = FormattedTotalRefInText(aFieldRef(k)) 'get the rtf text, ready for placing
-                                sFieldRtf = "{\rtf1\ansi\plain" + sFieldRtf + "}"
+                                sFieldRtf = "{\rtf1\ansi\plain " + sFieldRtf + "}"
                                 Clipboard.SetData(DataFormats.Rtf, sFieldRtf)
                                 doc.Fields(k).Result.Paste()
                             End If
@@ -367,7 +367,7 @@ Partial Public Class CiteManager
                             aFieldRef(k) = Regex.Replace(aFieldRef(k), "<|>", "")
                             FixsFieldRef(aFieldRef(k), sCitationType)
                             sFieldRtf = FormattedTotalRefInText(aFieldRef(k)) 'get the rtf text, ready for placing
-                            sFieldRtf = "{\rtf1\ansi\plain" + sFieldRtf + "}"
+                            sFieldRtf = "{\rtf1\ansi\plain " + sFieldRtf + "}"
                             Clipboard.SetData(DataFormats.Rtf, sFieldRtf)
                             doc.Fields(k).Result.Paste()
                         End If
@@ -378,7 +378,7 @@ Partial Public Class CiteManager
 
                 End If
                 If sText <> "" Then
-                    sText = "{\rtf1\ansi\plain" + sText & "}" 'make the text for the reflist in the rtf format
+                    sText = "{\rtf1\ansi\plain " + sText & "}" 'make the text for the reflist in the rtf format
 
                     'change the text of the reflist
                     Clipboard.SetData(DataFormats.Rtf, sText)

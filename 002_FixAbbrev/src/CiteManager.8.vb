@@ -476,6 +476,7 @@ Partial Public Class CiteManager
             Dim sDocPath As String = ""
             Dim sNewPath As String = ""
             GetPDFandFolderPath(sDocPath, sNewPath)
+            If sNewPath = "" Then Exit Sub
             Dim bFoundSomeFullTextFree As Boolean = False
             Try
                 ' Snapshots of the items and sDB give FindOnePDF a stable copy while the live list

@@ -44,7 +44,7 @@ Public Class DesignCitationFormat
 
             ' The result is wrapped in a minimal RTF header so that the control words added by
             ' FormattedRef take effect.
-            rtbExample.Rtf = "{\rtf1\ansi\plain" & FormattedRef() & "}"
+            rtbExample.Rtf = "{\rtf1\ansi\plain " & FormattedRef() & "}"
         End If
     End Sub
 
@@ -131,13 +131,13 @@ Public Class DesignCitationFormat
                 Exit For
             End If
         Next
-        If cmbCitationFormat.SelectedIndex > 0 Then
+        If cmbCitationFormat.SelectedIndex < 0 AndAlso cmbCitationFormat.Items.Count > 0 Then
             cmbCitationFormat.SelectedIndex = 0
         End If
     End Sub
 
     Private Sub tbCitationFormat_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbCitationFormat.TextChanged
-        rtbExample.Rtf = "{\rtf1\ansi\plain" & FormattedRef() & "}"
+        rtbExample.Rtf = "{\rtf1\ansi\plain " & FormattedRef() & "}"
     End Sub
 
     Public sRef As String

@@ -113,6 +113,7 @@ Public Class CitationTests
                           cm.tsbFixJournaNames.PerformClick()
                           Assert.Equal("In New England Journal of Medicine and in The Lancet; not N Engl J Medicine.", Host.App.ActiveDocument.Range().Text)
                       End Sub)
+            IO.File.AppendAllText(sFile, "Heart:Cor" & vbCrLf)
             ' With no fixes file the user is asked for one; No leaves the text as it is.
             Host.Settings.FixesFile = sFile & ".missing"
             Host.AnswerNextDialog("No")
@@ -172,6 +173,30 @@ Public Class CitationTests
                       Assert.DoesNotContain("<MedCite>", sCode)
                       Assert.Equal(Word.WdColorIndex.wdNoHighlight, doc.Fields(1).Highlight)
                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub LetterFirstStyleKeepsItsFirstWordAndRemovingItSelectsTheFirstStyle()
+        Dim sOld As String = Host.Settings.CitationFormat
+        Host.Settings.CitationFormat = sOld & "/Mine{AU1. TI.}{<AU2, YR>}{}"
+        Try
+            Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(x)}}.")
+            Host.OnUi(Sub()
+                          cm.AddRef2DBList(Host.sRefDoe)
+                          cm.cmbCitationFormat.SelectedItem = "Mine"
+                          cm.tsbUpdate.PerformClick()
+                          Assert.Equal("Doe, 2009", Host.App.ActiveDocument.Fields(1).Result.Text)
+                      End Sub)
+            Host.AnswerNextDialog("OK", Sub(f) Host.Click(CType(f, DesignCitationFormat).lblRemoveCitationFormat))
+            Host.OnUi(Sub()
+                          Host.Click(cm.lblDesignCitationFormat)
+                          Assert.Equal("JAMA", cm.cmbCitationFormat.Text)
+                          cm.tsbUpdate.PerformClick()
+                          Assert.Equal("1", Host.App.ActiveDocument.Fields(1).Result.Text)
+                      End Sub)
+        Finally
+            Host.Settings.CitationFormat = sOld
+        End Try
     End Sub
 
     <Fact>

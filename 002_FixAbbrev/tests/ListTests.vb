@@ -33,6 +33,43 @@ Public Class ListTests
     End Sub
 
     <Fact>
+    Public Sub MergeFromAboveKeepsTheOtherRowsMarkAndSelectsTheKeptRow()
+        Dim sPoe As String = Host.sRefDoe.Replace("<AU1>Doe</AU1>", "<AU1>Poe</AU1>")
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(1)}}.")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      cm.AddRef2DBList(sPoe)
+                      Host.SetRightClickedRow(cm, 0)
+                      cm.SelectToMergeToolStripMenuItem.PerformClick()
+                      cm.clbDatabase.SetProperty(1, 4, 7)
+                      Host.SetRightClickedRow(cm, 2)
+                  End Sub)
+        Host.AnswerNextDialog("Merge")
+        Host.OnUi(Sub()
+                      cm.MergeWithSelectionToolStripMenuItem.PerformClick()
+                      Assert.Equal(2, cm.clbDatabase.Items.Count)
+                      Assert.Equal(7, cm.clbDatabase.GetProperty(0, 4))
+                      Assert.Equal(1, cm.clbDatabase.SelectedIndex)
+                      Assert.Contains("Poe", cm.clbDatabase.GetText(1))
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RenamingUnclassifiedFillsTheFieldsEmptyHeading()
+        Dim sNoHead As String = Host.sRefDoe.Replace("<Head>Other</Head>", "<Head></Head>")
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & sNoHead & "</FSCite>||(1)}}.")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(sNoHead)
+                      cm.tsbHeadings.PerformClick()
+                      cm.clbDatabase.SelectedIndex = RowTexts(cm).IndexOf("Unclassified")
+                      cm.tbEditHeading.Text = "Methods"
+                      Host.Click(cm.lblHeadingUpdate)
+                      Assert.Contains("<Head>Methods</Head>", Host.App.ActiveDocument.Fields(1).Code.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub HeadingRenameReachesListAndFieldsAndMarkedRowsMoveUnderAHeading()
         Dim sRoeCardio As String = Host.sRefRoe.Replace("<Head>Other</Head>", "<Head>Cardio</Head>")
         Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(1)}} b {{ ADDIN FS.CITE <FSCite>" & sRoeCardio & Host.sRefDoe & "</FSCite>||(2)}}.")

@@ -42,7 +42,7 @@ Public Class PubmedCiteManagerTests
                       cm.AddRef2DBList(sOldDoe)
                       cm.UpdateReferenceFromPubmedToolStripMenuItem.PerformClick()
                   End Sub)
-        Host.WaitFor(Function() cm.sDB(0).Contains("<TI>Title testing.</TI>"))
+        Host.WaitFor(Function() cm.Msg.Text = "Completed Updating")
         Host.OnUi(Sub()
                       Assert.Equal("[2009 Doe] Title testing.", cm.clbDatabase.GetText(0))
                       Assert.StartsWith(" ADDIN FS.CITE <FSCite><MedCite><AU1>Doe</AU1>", Host.App.ActiveDocument.Fields(1).Code.Text)
@@ -65,6 +65,20 @@ Public Class PubmedCiteManagerTests
                       Assert.Equal(1, cm.clbDatabase.GetProperty(0, 3))
                       Assert.False(IO.File.Exists(IO.Path.Combine(Host.App.ActiveDocument.Path, "References", "2001Roe.pdf")))
                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FreeFullTextCheckOfAnUnsavedDocumentWritesNoPdf()
+        Dim cm As CiteManager = BothPanes("text").Item2
+        IO.File.Delete("\2009Doe.pdf")
+        Host.AnswerNextDialog("OK")
+        Host.OnUi(Sub()
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.CheckAllToolStripMenuItem.PerformClick()
+                  End Sub)
+        Host.WaitFor(Function() Not cm.t.IsAlive)
+        Assert.False(IO.File.Exists("\2009Doe.pdf"))
+        Host.OnUi(Sub() Assert.Equal(0, cm.clbDatabase.GetProperty(0, 4)))
     End Sub
 
     <Fact>

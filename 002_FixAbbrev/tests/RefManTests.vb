@@ -21,6 +21,9 @@ Public Class RefManTests
                       Assert.Contains("<TI>Edited title.</TI>", cm.sDB(0))
                       Dim sCode As String = Host.App.ActiveDocument.Fields(1).Code.Text
                       Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", sCode)
+                      rm.rtbTI.Text = "Edited again."
+                      Host.Click(rm.lblAU1)
+                      Assert.Contains("<TI>Edited again.</TI>", Host.App.ActiveDocument.Fields(1).Code.Text)
                   End Sub)
     End Sub
 
