@@ -136,6 +136,36 @@ Public Class CustomCheckedListBox
     MyBase.OnDragDrop(drgevent)
   End Sub
 
+  ''' <summary>
+  ''' Before the MouseDown handlers run, nIconPressedCode tells where the press is: 1 on the PDF
+  ''' icon drawn for the row, 2 on its PMID icon, 0 elsewhere. The icons stand where OnDrawItem
+  ''' draws them.
+  ''' </summary>
+  Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+    nIconPressedCode = 0
+    Dim index As Integer = Me.IndexFromPoint(e.Location)
+    If index > -1 Then
+      Dim rect As Rectangle = Me.GetItemRectangle(index)
+      Dim nPDF As Byte = Me.GetProperty(index, pPDF)
+      Dim nPMID As Byte = Me.GetProperty(index, pPMID)
+      Dim xPDF As Integer = rect.X + rect.Width - 11
+      Dim ptPDF, ptPMID As Point
+      If Me.Lines = 2 OrElse (Me.Lines > 2 AndAlso rect.Height > MyBase.FontHeight) Then
+        ptPDF = New Point(xPDF, rect.Top + MyBase.FontHeight)
+        ptPMID = New Point(xPDF, rect.Top + 4)
+      Else
+        ptPDF = New Point(xPDF, rect.Top + 2)
+        ptPMID = New Point(If(nPDF, xPDF - 9, xPDF + 3), rect.Top + 2)
+      End If
+      If nPDF AndAlso Not IsNothing(PDFIcon) AndAlso New Rectangle(ptPDF, PDFIcon.Size).Contains(e.Location) Then
+        nIconPressedCode = 1
+      ElseIf nPMID AndAlso Not IsNothing(PMIDIcon) AndAlso New Rectangle(ptPMID, PMIDIcon.Size).Contains(e.Location) Then
+        nIconPressedCode = 2
+      End If
+    End If
+    MyBase.OnMouseDown(e)
+  End Sub
+
   Public Function GetText(ByVal nIndex As Integer) As String
     'Returns the text from within the list item
     'Item text includes an index followed by the text that is returned.

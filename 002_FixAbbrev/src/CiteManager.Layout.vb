@@ -4,6 +4,7 @@ Partial Class CiteManager
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(CiteManager))
         Me.TableLayoutPanel3 = New System.Windows.Forms.TableLayoutPanel()
         Me.tbMain = New System.Windows.Forms.TabControl()
         Me.tpDatabase = New System.Windows.Forms.TabPage()
@@ -437,6 +438,8 @@ Partial Class CiteManager
         Me.clbDatabase.ContextMenuStrip = Me.CLBdatabaseMenu
         Me.clbDatabase.HeadingFont = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Bold)
         Me.clbDatabase.CollapsedHeadingFont = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Italic)
+        Me.clbDatabase.PDFIcon = CType(resources.GetObject("clbDatabase.PDFIcon"), System.Drawing.Icon)
+        Me.clbDatabase.PMIDIcon = CType(resources.GetObject("clbDatabase.PMIDIcon"), System.Drawing.Icon)
 
         'tbTools
         Me.tbTools.Controls.Add(Me.Panel4)

@@ -190,6 +190,36 @@ Public Class CustomCheckedListBox
     End Sub
 
     ''' <summary>
+    ''' Before the MouseDown handlers run, nIconPressedCode tells where the press is: 1 on the PDF
+    ''' icon drawn for the row, 2 on its PMID icon, 0 elsewhere. The icons stand where OnDrawItem
+    ''' draws them.
+    ''' </summary>
+    Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
+        Me._nIconPressedCode = 0
+        Dim nIndex As Integer = Me.IndexFromPoint(e.Location)
+        If nIndex > -1 Then
+            Dim rect As Rectangle = Me.GetItemRectangle(nIndex)
+            Dim bHasPDF As Byte = Me.GetProperty(nIndex, pPDF)
+            Dim bHasPMID As Byte = Me.GetProperty(nIndex, pPMID)
+            Dim nIconsX As Integer = rect.X + rect.Width - 11
+            Dim ptPDF, ptPMID As Point
+            If _Lines = 2 OrElse (_Lines > 2 AndAlso rect.Height > Me.FontHeight) Then
+                ptPDF = New Point(nIconsX, rect.Top + Me.FontHeight)
+                ptPMID = New Point(nIconsX, rect.Top + 4)
+            Else
+                ptPDF = New Point(nIconsX, rect.Top + 2)
+                ptPMID = New Point(If(bHasPDF, nIconsX - 9, nIconsX + 3), rect.Top + 2)
+            End If
+            If bHasPDF AndAlso Not IsNothing(Me.PDFIcon) AndAlso New Rectangle(ptPDF, Me.PDFIcon.Size).Contains(e.Location) Then
+                Me._nIconPressedCode = 1
+            ElseIf bHasPMID AndAlso Not IsNothing(Me.PMIDIcon) AndAlso New Rectangle(ptPMID, Me.PMIDIcon.Size).Contains(e.Location) Then
+                Me._nIconPressedCode = 2
+            End If
+        End If
+        MyBase.OnMouseDown(e)
+    End Sub
+
+    ''' <summary>
     ''' Returns an empty string for items of 8 characters or fewer and for any index that throws.
     ''' For example, an 8-character prefix followed by "Smith 2001" gives "Smith 2001".
     ''' </summary>
