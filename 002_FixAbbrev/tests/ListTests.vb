@@ -211,21 +211,21 @@ Public Class ListTests
         Host.WaitFor(Function() cm.clbDatabase.GetProperty(0, 2) = 1 AndAlso Not cm.t.IsAlive)
         Host.OnUi(Sub()
                       Dim a As ThisAddIn = Globals.ThisAddIn
-                      Dim sLog As Func(Of Integer) = Function() Regex.Matches(CType(a.formActivityLog, ActivityLog).tbLog.Text, "Error\.\.\.OpenWeb").Count
-                      Dim nWebLogged As Integer = sLog()
+                      Dim WebLogCount As Func(Of Integer) = Function() Regex.Matches(CType(a.formActivityLog, ActivityLog).tbLog.Text, "Error\.\.\.OpenWeb").Count
+                      Dim nWebLogged As Integer = WebLogCount()
                       Dim r As Drawing.Rectangle = cm.clbDatabase.GetItemRectangle(0)
                       Dim press As Action(Of Integer, Keys) = Sub(x, keys) Host.HoldKeys(keys, Sub() Host.Raise(cm.clbDatabase, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, x, r.Y + 5, 0)))
                       cm.clbDatabase.SelectedIndex = 0
                       ' Shift as on the PMID icon below: a plain press on the text starts a drag.
                       press(r.X + 2, Keys.Shift)
                       Assert.False(a.TaskPaneRefMan.Visible)
-                      Assert.Equal(nWebLogged, sLog())
+                      Assert.Equal(nWebLogged, WebLogCount())
                       press(r.Right - 6, Keys.None)
                       Assert.True(a.TaskPaneRefMan.Visible)
                       Assert.Equal("2009Doe", CType(a.TaskPaneRefMan.Control, RefMan).lblFileName.Text)
                       ' This machine has no program for a web page: the page handed on is logged as not opened.
                       press(r.Right - 16, Keys.Shift)
-                      Assert.Equal(nWebLogged + 1, sLog())
+                      Assert.Equal(nWebLogged + 1, WebLogCount())
                   End Sub)
     End Sub
 
