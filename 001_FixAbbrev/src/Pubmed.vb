@@ -229,7 +229,7 @@ Public Class Pubmed
                             sTemp = AddRef(sFAU, sYR, sAUs, nAu, sTI, sTA, sVO, sPages, sPMID, sAB, sPST, nRefs) & "(" & nRefs & ")" & vbCrLF
                             sPMID = "" : sFAU = "" : sSO = "" : sAU1 = ""
                             nAu = 0
-                            sTI = "" : sAB = "" : sPST = ""
+                            sTI = "" : sAB = "" : sPST = "" : sVO = "" : sPages = ""
                         End If
 
                     Case "DP" ' same as YR

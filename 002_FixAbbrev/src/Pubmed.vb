@@ -200,7 +200,7 @@ Public Class Pubmed
                             nAU = 0
                             sTI = ""
                             sAB = ""
-                            sPST = ""
+                            sPST = "" : sVO = "" : sPG = ""
                         End If
                     Case "DP"
                         sYY = Regex.Match(sLine, "^DP  - (\d+)").Groups(1).Value

@@ -68,13 +68,19 @@ Public Class PubmedTests
     End Sub
 
     <Fact>
-    Public Sub CvTemplateFillsJournalVolumeAndPages()
+    Public Sub CvTemplateFillsJournalVolumeAndPagesOfEachRecordOnly()
         Dim pm As Pubmed = Host.PubmedOn("text")
         Host.OnUi(Sub()
                       Host.Click(pm.lblCV)
                       pm.tbSearchTerm.Text = "11111111[PMID]"
                       pm.tsbHere.PerformClick()
                       Assert.Contains("Roe, Alice Another study. Other J 3 2001 5-9", pm.rtbOutput.Text)
+                      ' 33333333, ahead of print, has no VI and no PG; 12345667 before it has both.
+                      pm.tbSearchTerm.Text = "results"
+                      pm.tsbHere.PerformClick()
+                      Dim sLine As String = pm.rtbOutput.Lines.First(Function(s) s.Contains("White, Ken"))
+                      Assert.DoesNotContain("22", sLine)
+                      Assert.DoesNotContain("123-4", sLine)
                   End Sub)
     End Sub
 
