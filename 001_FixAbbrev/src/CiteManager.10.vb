@@ -218,7 +218,7 @@ Partial Public Class CiteManager
                             ' The field is rewritten as a plain EN.CITE field that carries its
                             ' data inline in the code text.
                             f.Code.Text = " ADDIN EN.CITE " & fld
-                        ElseIf f.Code.Fields.Count > 0 Then
+                        ElseIf Regex.IsMatch(sFld, "ADDIN EN.CITE") = True And f.Code.Fields.Count > 0 Then
                             Dim b As Byte() = System.Text.Encoding.Unicode.GetBytes(f.Code.Fields(1).Data)
                             Dim fld As String = System.Text.Encoding.Default.GetString(b)
                             fld = Regex.Replace(fld, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf MatchEvaluator2))
@@ -251,7 +251,7 @@ Partial Public Class CiteManager
                     Catch ex As Exception
                         Msg.Text = "Error NormalizeENDataFields2_2"
                     End Try
-                ElseIf fld.Code.Fields.Count > 0 Then
+                ElseIf Regex.IsMatch(sFld, "ADDIN EN.CITE") = True And fld.Code.Fields.Count > 0 Then
                     Try
                         Dim b As Byte() = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
                         Dim fStr As String = System.Text.Encoding.Default.GetString(b)

@@ -368,10 +368,11 @@ Partial Public Class CiteManager
                             f.Code.Text = s
                         Else
                             ' EN2FS returns False for an unknown library and also when it throws.
-                            ' Such fields keep their code and are highlighted.
+                            ' Such citation fields keep their code and are highlighted; a field
+                            ' with nothing to convert, such as one already in FS form, is left.
                             If EN2FS(s) Then
-                                f.Code.Text = " ADDIN FS.CITE <FSCite>" + s + "</FSCite>"
-                            Else
+                                If s <> f.Code.Text Then f.Code.Text = " ADDIN FS.CITE <FSCite>" + s + "</FSCite>"
+                            ElseIf Regex.IsMatch(s, "ADDIN") Then
                                 f.Result.HighlightColorIndex = Word.WdColorIndex.wdYellow
                             End If
                         End If
@@ -483,7 +484,8 @@ Partial Public Class CiteManager
             sText = Regex.Replace(sText, "</authors>", "</authors></contributors><titles>")
             sText = Regex.Replace(sText, "</title>", "</title></titles><periodical>")
             sText = Regex.Replace(sText, "</full-title>", "</full-title></periodical>")
-            sText = Regex.Replace(sText, "</volume>", "</volume><dates><year>" + sYear + "</year></dates><urls></urls></record>")
+            ' Each citation's dates take the year from its own <Year>, which comes before its volume.
+            sText = Regex.Replace(sText, "(<Year>(.*?)</Year>.*?)</volume>", "$1</volume><dates><year>$2" + sYear + "</year></dates><urls></urls></record>")
         Catch ex As Exception
             MyLog("Error...FS2EN")
         End Try

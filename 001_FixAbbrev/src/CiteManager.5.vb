@@ -526,7 +526,7 @@ Partial Public Class CiteManager
                                 ' Author, year and title must all match exactly. The matching
                                 ' citation is replaced by record sDB(nIndex) and the rest are kept
                                 ' as they are.
-                                If sCiteYR = sYR And sCiteAU1 = sAU1 And sCiteTI = sTI Then
+                                If sCiteYR = sYR And sCiteAU1 = Regex.Replace(sAU1, "(.*),.*", "$1") And sCiteTI = sTI Then
                                     sCurCite = sDB(nIndex)
                                     chkfield = True
                                 End If

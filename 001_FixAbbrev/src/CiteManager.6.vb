@@ -216,10 +216,9 @@ Partial Public Class CiteManager
                     End If
                     If sstring <> "" Then
                         Try
-                            ' This match is greedy, so with more than one bracket pair the file
-                            ' name spans from the first "[" to the last "]". The existing-file
-                            ' check used only the first pair.
-                            sName = System.Text.RegularExpressions.Regex.Match(CLB.GetText(nIndex), "\[(.*)\]").Groups(1).Value
+                            ' The file is named from the first bracket pair, as the existing-file
+                            ' check names it.
+                            sName = System.Text.RegularExpressions.Regex.Match(CLB.GetText(nIndex), "\[(.*?)\]").Groups(1).Value
                             sName = System.Text.RegularExpressions.Regex.Replace(sName, " *", "") & ".pdf"
                             sName = sFullPath & "\" & sName
                             ' DownloadFile reports no outcome, so status 1 means a PDF link was
@@ -301,18 +300,19 @@ Partial Public Class CiteManager
             sText = ""
             sURL = ""
             Me.Invoke(ooMyLog, "Error...GetTextFromURL")
-
+        Finally
+            If httpResponse IsNot Nothing Then httpResponse.Close()
         End Try
     End Sub
 
     Public Sub DownloadFile(ByVal sURL As String, ByVal sFileName As String)
+        Dim httpResponse As System.Net.HttpWebResponse
+        Dim fs As IO.FileStream
         Try
             Const ChunkSize As Integer = 256
             ooMyLog = New oMyLog(AddressOf MyLog)
             Dim http As System.Net.HttpWebRequest
-            Dim httpResponse As System.Net.HttpWebResponse
             Dim stream As IO.Stream
-            Dim fs As IO.FileStream
             Dim buffer As Byte()
 
             Dim size As Integer
@@ -351,6 +351,9 @@ Partial Public Class CiteManager
 
         Catch ex As Exception
             Me.Invoke(ooMyLog, "Error...DownloadFile")
+        Finally
+            If fs IsNot Nothing Then fs.Close()
+            If httpResponse IsNot Nothing Then httpResponse.Close()
         End Try
     End Sub
 

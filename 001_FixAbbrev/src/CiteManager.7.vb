@@ -559,7 +559,7 @@ Partial Public Class CiteManager
                                             ' A match needs the year, first author and title to be
                                             ' exactly equal. The first matching record highlights
                                             ' the field and stops the search in that field.
-                                            If ch = sYR And sAU1_2 = sAU1 And sTI2 = sTI Then
+                                            If ch = sYR And sAU1_2 = Regex.Replace(sAU1, "(.*),.*", "$1") And sTI2 = sTI Then
                                                 field.Result.HighlightColorIndex = WdColorIndex.wdYellow
                                                 Exit For
                                             End If

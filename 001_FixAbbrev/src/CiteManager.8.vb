@@ -26,9 +26,9 @@ Partial Public Class CiteManager
             Dim sabstract As String, ListIt As Integer
 
             Dim sHeading As String = ""
-            ListIt = itemToIndex
-            ' Walks back from the drop point to the nearest row whose property 1 is 0, which marks
-            ' a heading row. The moved entry is retagged with that heading before the list is
+            ListIt = itemToIndex - 1
+            ' Walks back from the row above the drop point, where the entry will stand, to the
+            ' nearest row whose property 1 is 0, which marks a heading row. The moved entry is retagged with that heading before the list is
             ' reordered.
             While ListIt >= 0
                 If clbDatabase.GetProperty(ListIt, 1) = 0 Then
@@ -146,7 +146,7 @@ Partial Public Class CiteManager
                 For Each oField In doc.Fields
                     With oField
                         If Not IsNothing(.Code.Text) Then
-                            .Code.Text = Regex.Replace(.Code.Text, "<Head>" & sOldHeading & "</Head>", _
+                            .Code.Text = Regex.Replace(.Code.Text, "<Head>" & Regex.Escape(sOldHeading) & "</Head>", _
                               "<Head>" & tbEditHeading.Text & "</Head>")
                             ' Field codes with an empty <Head></Head> belong to the "Unclassified" group,
                             ' so renaming "Unclassified" also fills in those empty tags.
@@ -278,25 +278,25 @@ Partial Public Class CiteManager
                     Exit Sub
                 End If
             End If
-            Dim sReader As New StreamReader(sFileName)
-            Dim sIn As String = sReader.ReadLine
-            Dim sFind, sReplace As String
-            Dim nPos As Integer
-            While Not IsNothing(sIn)
-                ' Each line reads "find:replace" and is split at the first colon, so the
-                ' replacement may contain further colons. Lines without a colon are skipped.
-                nPos = InStr(sIn, ":")
-                If nPos > 0 Then
-                    sFind = (Mid(sIn, 1, nPos - 1))
-                    sReplace = Mid(sIn, nPos + 1, Len(sIn))
-                    ' Journal fixes use case-sensitive, whole-word matching and replace every
-                    ' occurrence.
-                    Replace(sFind, sReplace, 2, app, True, True)
+            Using sReader As New StreamReader(sFileName)
+                Dim sIn As String = sReader.ReadLine
+                Dim sFind, sReplace As String
+                Dim nPos As Integer
+                While Not IsNothing(sIn)
+                    ' Each line reads "find:replace" and is split at the first colon, so the
+                    ' replacement may contain further colons. Lines without a colon are skipped.
+                    nPos = InStr(sIn, ":")
+                    If nPos > 0 Then
+                        sFind = (Mid(sIn, 1, nPos - 1))
+                        sReplace = Mid(sIn, nPos + 1, Len(sIn))
+                        ' Journal fixes use case-sensitive, whole-word matching and replace every
+                        ' occurrence.
+                        Replace(sFind, sReplace, 2, app, True, True)
 
-                End If
-                sIn = sReader.ReadLine
-            End While
-            sReader.Close()
+                    End If
+                    sIn = sReader.ReadLine
+                End While
+            End Using
 
         Catch ex As Exception
             MyLog("Error...tsbFixJournaNames_Click")

@@ -390,8 +390,7 @@ Partial Public Class CiteManager
         Try
             CheckDir = ""
 
-            ' Only subfolders are searched, deeper levels before a folder's own files; files lying
-            ' directly in the folder passed in are never checked.
+            ' Subfolders are searched first, deeper levels before a folder's own files.
             aDirInfo = oDir.GetDirectories
 
             For iFile = 0 To aDirInfo.Length - 1
@@ -402,17 +401,17 @@ Partial Public Class CiteManager
                     CheckDir = sResult
                     Exit Function
                 End If
+            Next
 
-                aFileInfo = aDirInfo(iFile).GetFiles("*.*")
-                For Each oFile In aFileInfo
-                    ' Compares the name up to the last dot, case-sensitively: "Smith2001.v2.pdf"
-                    ' gives "Smith2001.v2"; a name without a dot gives "" and never matches a
-                    ' non-empty search.
-                    If Regex.Match(oFile.Name, "(.*)\.").Groups.Item(1).Value = sFileName Then
-                        CheckDir = oFile.FullName
-                        Exit Function
-                    End If
-                Next
+            aFileInfo = oDir.GetFiles("*.*")
+            For Each oFile In aFileInfo
+                ' Compares the name up to the last dot, case-sensitively: "Smith2001.v2.pdf"
+                ' gives "Smith2001.v2"; a name without a dot gives "" and never matches a
+                ' non-empty search.
+                If Regex.Match(oFile.Name, "(.*)\.").Groups.Item(1).Value = sFileName Then
+                    CheckDir = oFile.FullName
+                    Exit Function
+                End If
             Next
 
         Catch ex As Exception
@@ -608,7 +607,8 @@ Partial Public Class CiteManager
                         ' and for which XX2FS returns True wins.
                         For i = 0 To iLimit
 
-
+                            ' Each format starts from the field's own code, which a failed one rewrites.
+                            sCode = oField.Code.Text
                             ' Check to see if citation text
                             If Regex.IsMatch(sCode, sREFieldStart(i)) Then
                                 ' change fields

@@ -313,21 +313,25 @@ Partial Public Class CiteManager
         ' if every word matches. Regex characters typed by the user act as pattern syntax.
         Dim s() As String = Regex.Split(Me.tbCLBSearch.Text, " +")
         Dim b As Boolean
-        For n1 As Integer = Me.clbDatabase.Items.Count - 1 To 0 Step -1
-            b = True
+        Try
+            For n1 As Integer = Me.clbDatabase.Items.Count - 1 To 0 Step -1
+                b = True
 
-            For Each s1 As String In s  'Must satisfy all conditions of each words
-                b = Regex.IsMatch(CType(Me.sDB(n1), String), s1, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                For Each s1 As String In s  'Must satisfy all conditions of each words
+                    b = Regex.IsMatch(CType(Me.sDB(n1), String), s1, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
 
-                If b = False Then Exit For
+                    If b = False Then Exit For
 
+                Next
+                If b = True Then
+                    Me.clbDatabase.SetProperty(n1, 6, 0)
+                Else
+                    Me.clbDatabase.SetProperty(n1, 6, 1)
+                End If
             Next
-            If b = True Then
-                Me.clbDatabase.SetProperty(n1, 6, 0)
-            Else
-                Me.clbDatabase.SetProperty(n1, 6, 1)
-            End If
-        Next
+        Catch ex As Exception
+            MyLog("Error...tbCLBSearch_TextChanged")
+        End Try
         Me.clbDatabase.SelectedIndex = n2
         Me.clbDatabase.bHoldRefresh = False
         Me.clbDatabase.Repaint()

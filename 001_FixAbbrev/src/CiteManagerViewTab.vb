@@ -141,7 +141,7 @@ Partial Public Class CiteManager
                             sFoundTI = System.Text.RegularExpressions.Regex.Match(sCite, "<TI>(.*)</TI>").Groups(1).Value
                             ' Every citation matching year, first author and title is dropped, so
                             ' duplicates within one field all go.
-                            If sFoundYR = sYR And sFoundAU1 = sAU1 And sFoundTI = sTI Then
+                            If sFoundYR = sYR And sFoundAU1 = System.Text.RegularExpressions.Regex.Replace(sAU1, "(.*),.*", "$1") And sFoundTI = sTI Then
                                 sCite = "" 'the reference is removed
                                 bOK = True
                             End If
@@ -212,10 +212,9 @@ Partial Public Class CiteManager
         Try
             If e.Button = Windows.Forms.MouseButtons.Right Then
                 nItemRightClick = clbDatabase.IndexFromPoint(e.X, e.Y)
-                ' IndexFromPoint returns 65535 when no row is under the pointer. That value and
-                ' index 0 leave the selection and the update item as they were, but the menu is
-                ' still shown.
-                If (nItemRightClick > 0 And nItemRightClick < 10000) Then
+                ' IndexFromPoint returns 65535 when no row is under the pointer. That value leaves
+                ' the selection and the update item as they were, but the menu is still shown.
+                If (nItemRightClick >= 0 And nItemRightClick < 10000) Then
                     clbDatabase.SelectedIndex = nItemRightClick
                     ' Property 3 equal to 1 enables the update from Pubmed item for that row.
                     If clbDatabase.GetProperty(nItemRightClick, 3) = 1 Then
@@ -488,7 +487,7 @@ Partial Public Class CiteManager
                                         If sCite <> "" Then
                                             sFoundAU1 = System.Text.RegularExpressions.Regex.Match(sCite, "<AU1>(.*)</AU1>").Groups(1).Value
                                             If System.Text.RegularExpressions.Regex.IsMatch(sFoundAU1, ",") Then
-                                                sFoundAU1 = System.Text.RegularExpressions.Regex.Match(sFoundAU1, "(.*),").Groups(1).Value
+                                                sFoundAU1 = System.Text.RegularExpressions.Regex.Match(sFoundAU1, "(.*?),").Groups(1).Value
                                             End If
                                             sFoundYR = System.Text.RegularExpressions.Regex.Match(sCite, "<YR>(.*)</YR>").Groups(1).Value
                                             sFoundTI = System.Text.RegularExpressions.Regex.Match(sCite, "<TI>(.*)</TI>").Groups(1).Value

@@ -447,11 +447,11 @@ Public Class ImportReferenceList
             Return ">"
         ElseIf mValue = "&lt;" Then
             Return "<"
-        ElseIf mValue = "&ndash" Then
+        ElseIf mValue = "&ndash;" Then
             Return "-"
-        ElseIf mValue = "&mdash" Then
+        ElseIf mValue = "&mdash;" Then
             Return "--"
-        ElseIf mValue = "&quot" Then
+        ElseIf mValue = "&quot;" Then
             Return """"
         End If
         Return m.Groups(0).Value

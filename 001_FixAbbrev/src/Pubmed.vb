@@ -606,11 +606,11 @@ Public Class Pubmed
                 Return (">")
             Case "&lt;"
                 Return ("<")
-            Case "&ndash"
+            Case "&ndash;"
                 Return ("-")
-            Case "&mdash"
+            Case "&mdash;"
                 Return ("--")
-            Case "&quot"
+            Case "&quot;"
                 Return (Chr(34))
             Case Else
                 Return (m.Groups(0).Value)

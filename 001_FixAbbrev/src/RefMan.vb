@@ -103,10 +103,9 @@ Public Class RefMan
             rtbYR.Text = sYR
 
 
-            ' "<AU>Smith J</AU><AU>Doe A</AU>" becomes "Smith J", "Doe A" and a trailing empty
-            ' line.
+            ' "<AU>Smith J</AU><AU>Doe A</AU>" becomes "Smith J" and "Doe A".
             sAUs = Regex.Replace(sAUs, "<AU>", "")
-            sAUsArray = Regex.Split(sAUs, "</AU>")
+            sAUsArray = Regex.Split(Regex.Replace(sAUs, "</AU>$", ""), "</AU>")
             rtbAUs.Lines = sAUsArray
 
             bInternalChange = True
@@ -128,9 +127,10 @@ Public Class RefMan
             sRef = sRef & "<AU>" & sAU & "</AU>"
         Next
 
-        ' Line breaks become RTF "\par " so the notes stay on one line; the single-line (.*)
-        ' patterns cannot read a value that spans lines.
-        sRTFNotes = Regex.Replace(rtbNotes.Text(), "\n", "\par ")
+        ' Backslashes and braces are escaped for the RTF the notes are loaded into, and line breaks
+        ' become RTF "\par " so the notes stay on one line; the single-line (.*) patterns cannot
+        ' read a value that spans lines.
+        sRTFNotes = Regex.Replace(Regex.Replace(rtbNotes.Text(), "([\\{}])", "\$1"), "\n", "\par ")
         sRef = sRef & "</AUS><TI>" & rtbTI.Text & "</TI><JN>" & rtbJN.Text & "</JN><PG>" & rtbPG.Text & "</PG><PMID>" & lblPMID.Text & "</PMID><VO>" & rtbVO.Text & "</VO><Notes>" & sRTFNotes & "</Notes><Head>" & rtbHeadings.Text & "</Head></MedCite>"
         Globals.ThisAddIn.CitManReference = sRef
         FormattedRef()
@@ -217,8 +217,8 @@ Public Class RefMan
                             sFullRef = "<MedCite" & sFullRef
                             'Need to test to see if this reference is the one we're updating
                             nsAU1 = Regex.Match(sFullRef, "<AU1>(.*)</AU1>").Groups(1).Value
-                            ' The field's first author is cut to the text before its last comma
-                            ' before comparing, so "Smith, J" is compared as "Smith".
+                            ' The field's first author, and below the stored one, are cut to the
+                            ' text before the last comma, so "Smith, J" is compared as "Smith".
                             If Regex.IsMatch(nsAU1, ",") Then
                                 nsAU1 = Regex.Match(nsAU1, "(.*),").Groups(1).Value
                             End If
@@ -227,7 +227,7 @@ Public Class RefMan
                             ' Matching uses the values kept from the last load or save, not the
                             ' edited boxes, so a reference is still found after its author, year
                             ' or title has been changed here.
-                            If nsYR = sYR And nsAU1 = sAU1 And nsTI = sTI Then
+                            If nsYR = sYR And nsAU1 = Regex.Replace(sAU1, "(.*),.*", "$1") And nsTI = sTI Then
                                 sFullRef = UpdateRef()
                                 bMatch = True
                             End If
@@ -258,8 +258,9 @@ Public Class RefMan
         Dim oDoc As Microsoft.Office.Interop.Word.Document = Globals.ThisAddIn.Application.ActiveDocument
         Dim sPath As String = oDoc.Path
         Dim sRefPath As String = ""
-        Dim objDirectoryInfo As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(sPath)
-        Dim objSubdirectories As System.IO.DirectoryInfo() = objDirectoryInfo.GetDirectories()
+        ' A document never saved has no folder, so it has no Ref subfolder either.
+        Dim objSubdirectories As System.IO.DirectoryInfo() = {}
+        If sPath <> "" Then objSubdirectories = New System.IO.DirectoryInfo(sPath).GetDirectories()
         Dim nCounter As Integer
         For nCounter = 0 To objSubdirectories.Length - 1
             If Regex.IsMatch(objSubdirectories(nCounter).Name, "^Ref", RegexOptions.IgnoreCase) Then

@@ -84,11 +84,11 @@ Public Class TestImportFormat
                 Return ">"
             Case "&lt;"
                 Return "<"
-            Case "&ndash"
+            Case "&ndash;"
                 Return "-"
-            Case "&mdash"
+            Case "&mdash;"
                 Return "--"
-            Case "&quot"
+            Case "&quot;"
                 Return """"
             Case "&apos;"
                 Return "'"
@@ -292,7 +292,8 @@ Public Class TestImportFormat
         wrdApp = Globals.ThisAddIn.Application
         lblTotalRefs.Text = Format(wrdDoc.Fields.Count)
         lblRefs.Text = "1"
-        ' Word field indexes start at 1, so the document needs at least one field.
+        ' Word field indexes start at 1; a document with no field has nothing to show.
+        If wrdDoc.Fields.Count = 0 Then Exit Sub
         Dim wrdField As Word.Field = wrdDoc.Fields(1)
         ' The result text is shown before the code is rewritten below.
         lblFieldResult.Text = wrdField.Result.Text
@@ -344,9 +345,9 @@ Public Class TestImportFormat
                     fld.Code.Text = " ADDIN EN.CITE " & ANSIstring
                 Else
 
-                    ' For other fields the data is taken from the first nested field, and only
-                    ' when one exists.
-                    If fld.Code.Fields.Count > 0 Then
+                    ' For other EN.CITE fields the data is taken from the first nested field, and
+                    ' only when one exists.
+                    If Regex.IsMatch(sActField, "ADDIN EN.CITE") And fld.Code.Fields.Count > 0 Then
                         bytes = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
                         ANSIstring = System.Text.Encoding.Default.GetString(bytes)
 
@@ -747,7 +748,7 @@ Public Class TestImportFormat
                 Exit For
             End If
         Next
-        If cmbImportFormat.SelectedIndex > 0 Then
+        If cmbImportFormat.SelectedIndex < 0 AndAlso cmbImportFormat.Items.Count > 0 Then
             cmbImportFormat.SelectedIndex = 0
 
         End If

@@ -556,7 +556,7 @@ getout:
                                             sTI_Ref = Regex.Match(sMedCite, "<TI>(.*)</TI>").Groups(1).Value
                                             ' A field is highlighted only when the year, first
                                             ' author and title all match exactly.
-                                            If sYR_Ref = sYR And sAU1_Ref = sAU1 And sTI_Ref = sTI Then
+                                            If sYR_Ref = sYR And sAU1_Ref = Regex.Replace(sAU1, "(.*),.*", "$1") And sTI_Ref = sTI Then
 
                                                 myField.Result.HighlightColorIndex = Microsoft.Office.Interop.Word.WdColorIndex.wdYellow
 

@@ -222,14 +222,14 @@ Partial Public Class CiteManager
                             If Regex.IsMatch(tmpStr, ",") Then
                                 ' The greedy pattern keeps everything before the last comma, e.g.
                                 ' "Smith, J" gives "Smith" and "Smith, J, K" gives "Smith, J";
-                                ' that is compared with the list entry's full AU1 text.
+                                ' that is compared with the list entry's AU1 cut the same way.
                                 tmpStr = Regex.Match(tmpStr, "(.*),").Groups(1).Value
                             End If
 
                             Dim _yr, _ti As String
                             _yr = Regex.Match(str, "<YR>(.*)</YR>").Groups(1).Value
                             _ti = Regex.Match(str, "<TI>(.*)</TI>").Groups(1).Value
-                            If _yr = yr And tmpStr = au And _ti = ti Then
+                            If _yr = yr And tmpStr = Regex.Replace(au, "(.*),.*", "$1") And _ti = ti Then
                                 str = ""
                                 IsFound = True
                             End If
@@ -314,9 +314,9 @@ Partial Public Class CiteManager
         Try
             If e.Button = Winforms.MouseButtons.Right Then
                 nItemRightClick = clbDatabase.IndexFromPoint(e.X, e.Y)
-                ' Only indices 1 to 9999 move the selection and set the update item; the menu
+                ' Only indices 0 to 9999 move the selection and set the update item; the menu
                 ' opens in any case.
-                If nItemRightClick > 0 And nItemRightClick < 10000 Then
+                If nItemRightClick >= 0 And nItemRightClick < 10000 Then
                     clbDatabase.SelectedIndex = nItemRightClick
                     If clbDatabase.GetProperty(nItemRightClick, CustomCheckedListBox.DataIndex.IsHighlighted) = 1 Then
                         UpdateReferenceFromPubmedToolStripMenuItem.Enabled = True

@@ -156,7 +156,7 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
                                         If s <> "" Then
 
                                             Dim sAU12 As String = Regex.Match(s, "<AU1>(.*)</AU1>").Groups.Item(1).Value
-                                            If Regex.IsMatch(sAU12, ",") Then sAU12 = Regex.Match(sAU12, "(.*),").Groups.Item(1).Value
+                                            If Regex.IsMatch(sAU12, ",") Then sAU12 = Regex.Match(sAU12, "(.*?),").Groups.Item(1).Value
                                             Dim sYR2 As String = Regex.Match(s, "<YR>(.*)</YR>").Groups.Item(1).Value
                                             Dim sTI2 As String = Regex.Match(s, "<TI>(.*)</TI>").Groups.Item(1).Value
 
@@ -213,10 +213,10 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
         Try
             Dim sHead As String = ""
 
-            Dim i As Integer = itemToIndex
-            ' This walks up from the drop position to the nearest non-selectable row, which is a
-            ' heading, and that row's text becomes the moved record's <Head>. If no heading lies
-            ' above, the record's heading is left as it was.
+            Dim i As Integer = itemToIndex - 1
+            ' This walks up from the row above the drop position, where the record will stand, to
+            ' the nearest non-selectable row, which is a heading, and that row's text becomes the
+            ' moved record's <Head>. If no heading lies above, the record's heading is left as it was.
             While i >= 0
                 If clbDatabase.GetProperty(i, CustomCheckedListBox.DataIndex.HasCode) = 0 Then
                     sHead = clbDatabase.GetText(i)

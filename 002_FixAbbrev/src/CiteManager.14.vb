@@ -25,15 +25,15 @@ Partial Public Class CiteManager
                     CheckDir = sSubDirFile
                     Exit Function
                 End If
-                Dim oInitialSubFiles As System.IO.FileInfo() = oInitialSubDirs(iDirCount).GetFiles("*.*")
-                For Each oInitialSubDirsFile As System.IO.FileInfo In oInitialSubFiles
-                    ' The greedy group takes the name up to the last dot, so "a.b.txt" compares as
-                    ' "a.b". A name without a dot gives no base name.
-                    If Regex.Match(oInitialSubDirsFile.Name, "(.*)\.").Groups(1).Value = sFileName Then
-                        CheckDir = oInitialSubDirsFile.FullName
-                        Exit Function
-                    End If
-                Next
+            Next
+            Dim oInitialSubFiles As System.IO.FileInfo() = oDir.GetFiles("*.*")
+            For Each oInitialSubDirsFile As System.IO.FileInfo In oInitialSubFiles
+                ' The greedy group takes the name up to the last dot, so "a.b.txt" compares as
+                ' "a.b". A name without a dot gives no base name.
+                If Regex.Match(oInitialSubDirsFile.Name, "(.*)\.").Groups(1).Value = sFileName Then
+                    CheckDir = oInitialSubDirsFile.FullName
+                    Exit Function
+                End If
             Next
         Catch ex As Exception
             MyLog("Error...CheckDir")
@@ -162,6 +162,8 @@ Partial Public Class CiteManager
                             ' Formats are tried in settings order, and the first that both matches
                             ' its key and converts wins.
                             For i = 0 To iCount
+                                ' Each format starts from the field's own code, which a failed one rewrites.
+                                sText = fld.Code.Text
                                 If Regex.IsMatch(sText, sKey(i)) Then
                                     If XX2FS( _
                                     sText, sSep(i), _
@@ -269,8 +271,8 @@ Partial Public Class CiteManager
     End Sub
     ''' <summary>
     ''' Parses one field's citation text with one stored format. sText is ByRef and is rewritten
-    ''' even when the result is False, so in ImportFormat a later format is tested against the
-    ''' already rewritten text. The result reflects only the last non-empty piece. On an exception
+    ''' even when the result is False, so ImportFormat gives each format the field's own code
+    ''' again. The result reflects only the last non-empty piece. On an exception
     ''' it returns whatever was last assigned, or False if nothing was.
     ''' </summary>
     Function XX2FS(ByRef sText As String, ByRef sSep As String, _
@@ -319,6 +321,7 @@ Partial Public Class CiteManager
                             sStartPage = Extractor(sString, sSepPageStart, iP) : RemoveXML(sStartPage)
                             sEndPage = Extractor(sString, sSepPageEnd, iP) : RemoveXML(sEndPage)
                             ' Pages are built only when a start page was found.
+                            sPages = ""
                             If sStartPage <> "" Then
                                 sPages = sStartPage & "-" & sEndPage
                             End If
@@ -430,7 +433,7 @@ Partial Public Class CiteManager
                         Else
                             ' Word collections are 1-based, so Fields(1) is the first nested
                             ' field.
-                            If fld.Code.Fields.Count > 0 Then 'EN output from CWYW5
+                            If Regex.IsMatch(sText, "ADDIN EN.CITE") And fld.Code.Fields.Count > 0 Then 'EN output from CWYW5
                                 Xorgin = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
                                 Dim stxt As String = System.Text.Encoding.Default.GetString(Xorgin)
                                 stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf MatchEvaluator2)
@@ -466,7 +469,7 @@ Partial Public Class CiteManager
                         Msg.Text = "Error NormalizeENDataFields2_2"
                     End Try
                 Else
-                    If fld.Code.Fields.Count > 0 Then 'EN output from CWYW5
+                    If Regex.IsMatch(sText, "ADDIN EN.CITE") And fld.Code.Fields.Count > 0 Then 'EN output from CWYW5
                         Try
                             Xorgin = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
                             Dim stxt As String = System.Text.Encoding.Default.GetString(Xorgin)

@@ -269,18 +269,22 @@ Partial Public Class CiteManager
         ' term, which matches every entry.
         Dim sTextInTb() As String = Regex.Split(tbCLBSearch.Text, " +")
         Dim bFound As Boolean
-        For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
-            bFound = True
-            For Each sTb As String In sTextInTb
-                bFound = Regex.IsMatch(sDB(i), sTb, RegexOptions.IgnoreCase)
-                If bFound = False Then Exit For
-            Next
-            If bFound Then
-                clbDatabase.SetProperty(i, 6, 0)
-            Else
-                clbDatabase.SetProperty(i, 6, 1)
-            End If
-        Next i
+        Try
+            For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
+                bFound = True
+                For Each sTb As String In sTextInTb
+                    bFound = Regex.IsMatch(sDB(i), sTb, RegexOptions.IgnoreCase)
+                    If bFound = False Then Exit For
+                Next
+                If bFound Then
+                    clbDatabase.SetProperty(i, 6, 0)
+                Else
+                    clbDatabase.SetProperty(i, 6, 1)
+                End If
+            Next i
+        Catch ex As Exception
+            MyLog("Error...tbCLBSearch_TextChanged")
+        End Try
         clbDatabase.SelectedIndex = nSelectedIndex
         clbDatabase.bHoldRefresh = False
         clbDatabase.Repaint()

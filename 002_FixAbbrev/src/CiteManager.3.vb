@@ -351,9 +351,8 @@ Partial Public Class CiteManager
                     Dim m As Match = rgxPMID.Match(sRef)
                     While m.Success
                         For iref = 1 To cnt
-                            ' The ID is used as a pattern, so the first reference containing those
-                            ' digits anywhere is added.
-                            If Regex.IsMatch(aString(iref), m.Groups(1).Value) Then
+                            ' The reference whose PMID is that ID is added.
+                            If Regex.IsMatch(aString(iref), "<PMID>" & m.Groups(1).Value & "</PMID>") Then
                                 AddRef2DBList(aString(iref), 0, "")
                                 Exit For
                             End If
@@ -386,6 +385,7 @@ Partial Public Class CiteManager
                         Dim sr As New IO.StreamReader(httpResponse.GetResponseStream)
                         bPubmedGreen = False
                         Dim sInput As String = sr.ReadToEnd
+                        httpResponse.Close()
                         ' Line breaks are removed so a link split across lines in the page source
                         ' still matches. Only the first link found is used.
                         sInput = Regex.Replace(sInput, "\r|\n", "")

@@ -99,8 +99,9 @@ Partial Public Class CiteManager
                         fauAuthor = Regex.Match(FAU, "(.*),").Groups(1).Value
 
                         ReferenceAuthorNumber += 1
-                        ' Authors fill slots 1 to 50 and slot 0 stays unused. A 51st author
-                        ' throws, the outer handler logs it, and no reference is added.
+                        ' Authors fill slots from 1 and slot 0 stays unused; the list grows past
+                        ' 50 authors.
+                        If ReferenceAuthorNumber > UBound(PurgedAuthorList) Then ReDim Preserve PurgedAuthorList(ReferenceAuthorNumber)
                         PurgedAuthorList(ReferenceAuthorNumber) = FAU
 
                         'only care about the first author for now
@@ -192,9 +193,9 @@ Partial Public Class CiteManager
             Dim s As String = m.Groups(0).Value
             If s = "&gt;" Then Return ">"
             If s = "&lt;" Then Return "<"
-            If s = "&ndash" Then Return "-"
-            If s = "&mdash" Then Return "--"
-            If s = "&quot" Then Return """"
+            If s = "&ndash;" Then Return "-"
+            If s = "&mdash;" Then Return "--"
+            If s = "&quot;" Then Return """"
             If s = "&apos;" Then Return "'"
             Return m.Groups(0).Value
 

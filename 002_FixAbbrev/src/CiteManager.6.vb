@@ -253,8 +253,9 @@ Partial Public Class CiteManager
                             FS2EN(sCode)
                             fld.Code.Text = sCode
                         ElseIf EN2FS(sCode) = True Then
-                            fld.Code.Text = " ADDIN FS.CITE <FSCite>" & sCode & "</FSCite>"
-                        Else
+                            ' A field with nothing to convert, such as one already in FS form, is left.
+                            If sCode <> fld.Code.Text Then fld.Code.Text = " ADDIN FS.CITE <FSCite>" & sCode & "</FSCite>"
+                        ElseIf Regex.IsMatch(sCode, "ADDIN") Then
                             fld.Result.HighlightColorIndex = Microsoft.Office.Interop.Word.WdColorIndex.wdYellow
                         End If
                     End If
@@ -372,6 +373,7 @@ Partial Public Class CiteManager
                             Dim sPage1, sPage2 As String
                             sPage1 = Regex.Match(sRef, "<Start_Page>(.*)</Start_Page>").Groups(1).Value
                             sPage2 = Regex.Match(sRef, "<End_Page>(.*)</End_Page>").Groups(1).Value
+                            sPages = ""
                             If sPage1 <> "" Then
                                 sPages = sPage1 & "-" & sPage2
                             End If
@@ -430,7 +432,8 @@ Partial Public Class CiteManager
 
             sText = Regex.Replace(sText, "</full-title>", "</full-title></periodical>")
 
-            sText = Regex.Replace(sText, "</volume>", "</volume><dates><year>" & sYear & "</year></dates><urls></urls></record>")
+            ' Each citation's dates take the year from its own <Year>, which comes before its volume.
+            sText = Regex.Replace(sText, "(<Year>(.*?)</Year>.*?)</volume>", "$1</volume><dates><year>$2" & sYear & "</year></dates><urls></urls></record>")
 
         Catch ex As Exception
             MyLog("Error...FS2EN")

@@ -439,7 +439,7 @@ Partial Public Class CiteManager
                                     ' All three of year, first author and title must match
                                     ' exactly. The matching block is replaced by the sDB entry and
                                     ' the others are kept in order.
-                                    If sCite3 = sYR And sAU1ref = sAU1 And sWrapBefore = sTI Then
+                                    If sCite3 = sYR And sAU1ref = Regex.Replace(sAU1, "(.*),.*", "$1") And sWrapBefore = sTI Then
                                         sCite1 = sDB(nIndex)
                                         bFound = True
                                     End If

@@ -468,11 +468,11 @@ Public Class ImportReferenceList
                 Return ">"
             Case "&lt;"
                 Return "<"
-            Case "&ndash"
+            Case "&ndash;"
                 Return "-"
-            Case "&mdash"
+            Case "&mdash;"
                 Return "--"
-            Case "&quot"
+            Case "&quot;"
                 Return """"
             Case Else
                 Return m.Groups(0).Value

@@ -495,11 +495,11 @@ Public Class Pubmed
                 Return ">"
             Case "&lt;"
                 Return "<"
-            Case "&ndash"
+            Case "&ndash;"
                 Return "-"
-            Case "&mdash"
+            Case "&mdash;"
                 Return "--"
-            Case "&quot"
+            Case "&quot;"
                 Return """"
             Case Else
                 Return m.Groups(0).Value
