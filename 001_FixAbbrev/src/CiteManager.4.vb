@@ -248,8 +248,8 @@ Partial Public Class CiteManager
             sOrder = Regex.Replace(sOrder, "(?<F>[a-z])({.*?})", "\${F} $1\${F}0")
             If sAU = "" Then
                 ' With no authors, the {AU} field is dropped together with the punctuation up to
-                ' the next field.
-                sOrder = Regex.Match(sOrder, "(.*){AU}").Groups.Item(1).Value + Regex.Match(sOrder, "{AU}\W*({.*)").Groups.Item(1).Value
+                ' the next field. A pattern with no {AU} is kept.
+                If Regex.IsMatch(sOrder, "{AU}") Then sOrder = Regex.Match(sOrder, "(.*){AU}").Groups.Item(1).Value + Regex.Match(sOrder, "{AU}\W*({.*)").Groups.Item(1).Value
             Else
                 sAU = Regex.Replace(sAU, "([A-Z])\. *", "$1")
                 sAU = Regex.Replace(sAU, ",", "")

@@ -17,7 +17,7 @@ Partial Public Class CiteManager
         ' when headings are switched off.
         clbDatabase.SortMethod = 3
         tsbSortYearAscending.Image = My.Resources.IconSortYearUp24
-        tsbSortYear.Image = My.Resources.IconSortYearUpPressed24
+        tsbSortYear.Image = My.Resources.IconSorYearDownPressed24
         tsbSortIndex.Image = My.Resources.IconSortIndex24
         tsbSortAuthor.Image = My.Resources.IconSortAuthor24
     End Sub
@@ -34,7 +34,7 @@ Partial Public Class CiteManager
                 End If
             Next
 
-            SortDBn(y, clbDatabase.Items.Count - 1, True)
+            SortDBn(y, clbDatabase.Items.Count - 1, False)
         Catch ex As Exception
             MyLog("Error...ToolStripButton1_Click")
         End Try
@@ -45,7 +45,7 @@ Partial Public Class CiteManager
         If clbDatabase.HeadingsOn Then HeadingsOn()
         clbDatabase.SortMethod = 4
         tsbSortYearAscending.Image = My.Resources.IconSortYearUpPressed24
-        tsbSortYear.Image = My.Resources.IconSortYearUp24
+        tsbSortYear.Image = My.Resources.IconSorYearDown24
         tsbSortIndex.Image = My.Resources.IconSortIndex24
         tsbSortAuthor.Image = My.Resources.IconSortAuthor24
     End Sub
@@ -111,8 +111,7 @@ Partial Public Class CiteManager
 
             Dim fFiles() As IO.FileInfo
             ' Only sPath and its direct subfolders are searched. The first file named sFileName
-            ' with any extension whose path contains ".pdf" or ".htm" wins, and the match is
-            ' case-sensitive.
+            ' with the extension .pdf, .htm or .html, in any case, wins.
             fFiles = oFolder.GetFiles(sFileName & ".*")
             If Regex.IsMatch(oFolder.Name, "^ref", RegexOptions.IgnoreCase) Then
                 ' A folder whose name starts with "ref" is returned in sFullPath even when no file
@@ -121,7 +120,7 @@ Partial Public Class CiteManager
             End If
 
             For Each fi As IO.FileInfo In fFiles
-                If Regex.IsMatch(fi.FullName, "(\.pdf|\.htm)") Then
+                If Regex.IsMatch(fi.Extension, "^\.(pdf|html?)$", RegexOptions.IgnoreCase) Then
                     sFullPath = fi.FullName
                     If bOpen Then
                         If bInside Then
@@ -147,7 +146,7 @@ Partial Public Class CiteManager
                 fFiles = dirs(y).GetFiles(sFileName & ".*")
 
                 For Each fi As IO.FileInfo In fFiles
-                    If Regex.IsMatch(fi.FullName, "(\.pdf|\.htm)") Then
+                    If Regex.IsMatch(fi.Extension, "^\.(pdf|html?)$", RegexOptions.IgnoreCase) Then
                         sFullPath = fi.FullName
                         If bOpen Then
                             If bInside Then
@@ -236,7 +235,7 @@ Partial Public Class CiteManager
                 clbDatabase.IconsOn = False
                 tsbCheckPdfFiles.Image = My.Resources.IconFileGlobe20x24
             Else
-                IconsOn()
+                IconsOn(bRemoveHighlight)
                 clbDatabase.IconsOn = True
                 tsbCheckPdfFiles.Image = My.Resources.IconFileGlobePressed20x242
             End If

@@ -30,29 +30,30 @@ Partial Public Class CiteManager
             bFlag = False
 
             Try
-                ' Items and sDB are copied before the loop so FindOnePDF reads stable data by
-                ' index while the live list may change. Both copies start with the live list's
-                ' indexes.
+                ' Items and sDB are copied on the pane's thread before the loop, so this thread and
+                ' FindOnePDF read stable data by index while the live list may change. Both copies
+                ' start with the live list's indexes.
                 Dim CLB As New CustomCheckedListBox
-                For Each oCLBi In clbDatabase.Items()
-                    CLB.Items.Add(oCLBi)
-                Next
-
                 Dim DB As New ArrayList
-                For Each oCLBi In sDB
-                    DB.Add(oCLBi)
-                Next
+                Me.Invoke(New MethodInvoker(Sub()
+                                                For Each oCLBi In clbDatabase.Items()
+                                                    CLB.Items.Add(oCLBi)
+                                                Next
+                                                For Each oCLBi In sDB
+                                                    DB.Add(oCLBi)
+                                                Next
+                                            End Sub))
                 Dim x As Integer
-                For x = 0 To clbDatabase.Items.Count() - 1
+                For x = 0 To CLB.Items.Count() - 1
 
                     ' Items whose property 2 is already 1 are marked as having a cached full text
                     ' and are skipped.
-                    If clbDatabase.GetProperty(x, 2) = 0 Then
+                    If CLB.GetProperty(x, 2) = 0 Then
                         Dim nStatusFound As Byte = 0
                         If bCheckOnlySelected = True Then
                             ' In selected-only mode, only items whose property 4 is 7 are
                             ' searched.
-                            If clbDatabase.GetProperty(x, 4) = 7 Then
+                            If CLB.GetProperty(x, 4) = 7 Then
                                 nStatusFound = FindOnePDF(x, spath, sFullPath, CLB, DB)
                             End If
                         Else
@@ -62,7 +63,7 @@ Partial Public Class CiteManager
                             ' Text at x in the live list differs from the snapshot when the list
                             ' changed during the scan. From then on no more properties are set by
                             ' index, and CompleteCheckingFreePDF runs once at the end.
-                            If clbDatabase.GetText(x) = CLB.GetText(x) Then
+                            If Me.Invoke(New Func(Of String)(Function() clbDatabase.GetText(x))) = CLB.GetText(x) Then
                                 Me.Invoke(ooCLBSetProperty, x, CByte(2), CByte(1))
                             Else
                                 bFlag = True
@@ -186,10 +187,8 @@ Partial Public Class CiteManager
                     sstring = "http://www.ncbi.nlm.nih.gov" & sstring 'full link to main site
 
                     GetTextFromURL(sstring, refText, "")
-                    ' Branches are tried in this order. The first test matches any ".pdf" text,
-                    ' but only a content="....pdf" attribute yields a link; otherwise sstring
-                    ' becomes "".
-                    If System.Text.RegularExpressions.Regex.IsMatch(refText, "(.{1,100}\.pdf)") Then
+                    ' Branches are tried in this order; the first takes a content="....pdf" attribute.
+                    If System.Text.RegularExpressions.Regex.IsMatch(refText, "content=""(.{1,100}\.pdf)""", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Singleline) Then
                         sRegex = "content=""(.{1,100}\.pdf)"""
                         sstring = System.Text.RegularExpressions.Regex.Match(refText, sRegex, System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Singleline).Groups(1).Value
                     ElseIf System.Text.RegularExpressions.Regex.IsMatch(refText, "(http://www.sciencedirect.com)") Then
@@ -221,10 +220,10 @@ Partial Public Class CiteManager
                             sName = System.Text.RegularExpressions.Regex.Match(CLB.GetText(nIndex), "\[(.*?)\]").Groups(1).Value
                             sName = System.Text.RegularExpressions.Regex.Replace(sName, " *", "") & ".pdf"
                             sName = sFullPath & "\" & sName
-                            ' DownloadFile reports no outcome, so status 1 means a PDF link was
-                            ' found and a download was attempted.
+                            ' DownloadFile reports no outcome, so status 1 means the file was
+                            ' written.
                             DownloadFile(sstring, sName)
-                            nStatusFound = 1
+                            If IO.File.Exists(sName) Then nStatusFound = 1
                             Exit Try
                         Catch ex As Exception
                             Me.Invoke(ooMyLog, "Error...FindOnePDF..PDF download")

@@ -266,6 +266,8 @@ Partial Public Class CiteManager
             sNotes = ""
             sAbstract = ""
             sPST = ""
+            ' The record's own PMID line sets it again, so a blank line before any record adds none.
+            sPMID = ""
 
             For Each s In u
 

@@ -243,9 +243,9 @@ Partial Public Class CiteManager
                     OpenPDF(True)
                 End If
             ElseIf clbDatabase.nIconPressedCode = 2 Then 'Web file
-                If (ModifierKeys And Keys.Shift) <> 0 Then
+                If (ModifierKeys And (Keys.Shift Or Keys.Control)) = Keys.Shift Then
                     OpenWeb(False)
-                ElseIf (ModifierKeys And Keys.Control) <> 0 Then
+                ElseIf (ModifierKeys And (Keys.Shift Or Keys.Control)) = Keys.Control Then
                     OpenCustomWeb(True)
                     CopyPath()
                 ElseIf ((ModifierKeys And Keys.Control) <> 0) And ((ModifierKeys And Keys.Shift) <> 0) Then

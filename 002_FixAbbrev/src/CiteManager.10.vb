@@ -280,6 +280,8 @@ Partial Public Class CiteManager
             sAbstract = ""
             sYR = ""
             sHead = ""
+            ' The record's own PMID line sets it again, so a blank line before any record adds none.
+            sPMID = ""
 
             For Each sL In sLine
                 ' The tag is the run of word characters at the start of a line, e.g. "FAU - Smith,

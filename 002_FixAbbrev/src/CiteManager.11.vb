@@ -337,10 +337,10 @@ Partial Public Class CiteManager
                     OpenPDF(True)
                 End If
             ElseIf clbDatabase.nIconPressedCode = 2 Then
-                If (Winforms.Control.ModifierKeys And Winforms.Keys.Shift) <> 0 Then
+                If (Winforms.Control.ModifierKeys And (Winforms.Keys.Shift Or Winforms.Keys.Control)) = Winforms.Keys.Shift Then
                     OpenWeb(False)
                 Else
-                    If (Winforms.Control.ModifierKeys And Winforms.Keys.Control) <> 0 Then
+                    If (Winforms.Control.ModifierKeys And (Winforms.Keys.Shift Or Winforms.Keys.Control)) = Winforms.Keys.Control Then
                         OpenCustomWeb(True)
                         CopyPath()
 

@@ -316,7 +316,7 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
                 Dim wc As Word.Field
                 For Each wc In doc.Fields
                     If Not IsNothing(wc.Code.Text) Then
-                        wc.Code.Text = Regex.Replace(wc.Code.Text, "<Head>" + sCurrentHeading + "</Head>", "<Head>" + tbEditHeading.Text + "</Head>")
+                        wc.Code.Text = Regex.Replace(wc.Code.Text, "<Head>" + Regex.Escape(sCurrentHeading) + "</Head>", "<Head>" + tbEditHeading.Text + "</Head>")
                         ' Citations with an empty <Head> are treated as belonging to "Unclassified" and
                         ' are renamed along with it.
                         If sCurrentHeading = "Unclassified" Then wc.Code.Text = Regex.Replace(wc.Code.Text, "<Head></Head>", "<Head>" + tbEditHeading.Text + "</Head>")

@@ -20,8 +20,8 @@ Partial Public Class CiteManager
             iNode = TreeView1.Nodes.Add("(Root)" + sPath)
             Dim m As String
             Dim nCount As Integer = 0
-            ' Slots 1 to 999 hold the keys and slot 0 stays unused, so AddSubDir reads the names
-            ' from index 1 to nNamesCount.
+            ' Slots from 1 hold the keys, growing past 999, and slot 0 stays unused, so AddSubDir
+            ' reads the names from index 1 to nNamesCount.
             Dim sNames(999) As String
             For i As Integer = 0 To clbDatabase.Items.Count - 1
                 ' The key is the text inside the first pair of square brackets with all spaces
@@ -31,6 +31,7 @@ Partial Public Class CiteManager
                 m = System.Text.RegularExpressions.Regex.Replace(m, " *", "")
                 If m <> "" Then
                     nCount += 1
+                    If nCount > UBound(sNames) Then ReDim Preserve sNames(nCount)
                     sNames(nCount) = m
                 End If
             Next

@@ -922,7 +922,7 @@ Partial Public Class CiteManager
                     n(i) = nCount + 1 'prevents sort errors...see above
                 End If
             Next
-            SortDBn(n, nCount, False)
+            SortDBn(n, nCount, True)
         Catch ex As Exception
             MyLog("Error...tsbSortYear_Click")
         End Try

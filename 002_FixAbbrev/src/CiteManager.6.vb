@@ -94,9 +94,8 @@ Partial Public Class CiteManager
 
             If sAuthor1 = "" Then
                 ' With no author list, {AU} is removed. Text after it survives only when nothing
-                ' but non-word characters lead to the next field. If the pattern has no {AU} at
-                ' all, both matches are empty and so is the result.
-                sRef = Regex.Match(sRef, "(.*){AU}").Groups(1).Value & Regex.Match(sRef, "{AU}\W*({.*)").Groups(1).Value
+                ' but non-word characters lead to the next field. A pattern with no {AU} is kept.
+                If Regex.IsMatch(sRef, "{AU}") Then sRef = Regex.Match(sRef, "(.*){AU}").Groups(1).Value & Regex.Match(sRef, "{AU}\W*({.*)").Groups(1).Value
             Else
 
 

@@ -48,7 +48,7 @@ Partial Public Class CiteManager
                 End If
             Next
             ' Same keys as Sort3YearDown with the order reversed.
-            SortDBn(n, nCount, True)
+            SortDBn(n, nCount, False)
         Catch ex As Exception
             MyLog("Error...ToolStripButton1_Click")
         End Try

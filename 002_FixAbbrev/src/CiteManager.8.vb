@@ -152,7 +152,7 @@ Partial Public Class CiteManager
                 clbDatabase.IconsOn = False
                 tsbCheckPdfFiles.Image = My.Resources.IconFileGlobe20x24
             Else
-                IconsOn()
+                IconsOn(bRemoveHighlight)
                 clbDatabase.IconsOn = True
                 tsbCheckPdfFiles.Image = My.Resources.IconFileGlobePressed20x242
             End If
@@ -479,30 +479,32 @@ Partial Public Class CiteManager
             If sNewPath = "" Then Exit Sub
             Dim bFoundSomeFullTextFree As Boolean = False
             Try
-                ' Snapshots of the items and sDB give FindOnePDF a stable copy while the live list
-                ' may be re-sorted.
+                ' Snapshots of the items and sDB, taken on the pane's thread, give this thread and
+                ' FindOnePDF a stable copy while the live list may be re-sorted.
                 Dim clbTemp As New CustomCheckedListBox
-                For Each it In clbDatabase.Items
-                    clbTemp.Items.Add(it)
-                Next
                 Dim sdbTemp As New ArrayList
-                For Each st In sDB
-                    sdbTemp.Add(st)
-                Next
-                For i As Integer = 0 To clbDatabase.Items.Count - 1
+                Invoke(New MethodInvoker(Sub()
+                                             For Each it In clbDatabase.Items
+                                                 clbTemp.Items.Add(it)
+                                             Next
+                                             For Each st In sDB
+                                                 sdbTemp.Add(st)
+                                             Next
+                                         End Sub))
+                For i As Integer = 0 To clbTemp.Items.Count - 1
                     ' Only rows without a local PDF are checked.
-                    If clbDatabase.GetProperty(i, 2) = 0 Then
+                    If clbTemp.GetProperty(i, 2) = 0 Then
                         Dim bfoundPDF As Byte = 0
                         If bCheckOnlySelected Then
                             ' Property 4 must be 7 for a row to count in selected-only mode.
-                            If (clbDatabase.GetProperty(i, 4) = 7) Then bfoundPDF = FindOnePDF(i, sDocPath, sNewPath, clbTemp, sdbTemp)
+                            If (clbTemp.GetProperty(i, 4) = 7) Then bfoundPDF = FindOnePDF(i, sDocPath, sNewPath, clbTemp, sdbTemp)
                         Else
                             bfoundPDF = FindOnePDF(i, sDocPath, sNewPath, clbTemp, sdbTemp)
                         End If
                         If bfoundPDF > 0 Then
                             If bFoundSomeFullTextFree = False Then
                                 ' check to make sure index did not change due to sort
-                                If clbDatabase.GetText(i) = clbTemp.GetText(i) Then
+                                If Invoke(New Func(Of String)(Function() clbDatabase.GetText(i))) = clbTemp.GetText(i) Then
                                     Invoke(ooCLBSetProperty, i, CByte(2), CByte(1))
                                 Else
                                     bFoundSomeFullTextFree = True

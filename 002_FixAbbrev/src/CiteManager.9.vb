@@ -114,7 +114,7 @@ Partial Public Class CiteManager
                             ' Checked in order: a direct .pdf in a content attribute, then a
                             ' sciencedirect link, then a PDFSTART link; the first that matches
                             ' decides the route.
-                            If Regex.IsMatch(sCLBText, "(.{1,100}\.pdf)") Then
+                            If Regex.IsMatch(sCLBText, "content=""(.{1,100}\.pdf)""", RegexOptions.Singleline Or RegexOptions.IgnoreCase) Then
                                 sRegexForHTML = "content=""(.{1,100}\.pdf)"""
                                 sPubmedHTML = Regex.Match(sCLBText, sRegexForHTML, RegexOptions.Singleline Or RegexOptions.IgnoreCase).Groups(1).Value
                             ElseIf Regex.IsMatch(sCLBText, "(http://www.sciencedirect.com)") Then
@@ -140,15 +140,15 @@ Partial Public Class CiteManager
                             If sPubmedHTML <> "" Then
                                 Try
 
-                                    Dim sSaveFileName As String = Regex.Match(CLB.GetText(nIndex), "\[(.*)\]").Groups(1).Value
+                                    Dim sSaveFileName As String = Regex.Match(CLB.GetText(nIndex), "\[(.*?)\]").Groups(1).Value
                                     ' Spaces are removed and .pdf added, e.g. "[Smith 2003]" gives
                                     ' sFullPath\Smith2003.pdf.
                                     sSaveFileName = Regex.Replace(sSaveFileName, " *", "") + ".pdf"
                                     sSaveFileName = sFullPath + "\" + sSaveFileName
                                     ' DownloadFile catches its own exceptions, so failures there
-                                    ' do not reach this Catch.
+                                    ' do not reach this Catch; only a written file is a success.
                                     DownloadFile(sPubmedHTML, sSaveFileName)
-                                    bSuccess = 1
+                                    If File.Exists(sSaveFileName) Then bSuccess = 1
                                 Catch ex As Exception
                                     Invoke(ooMyLog, New Object() {"Error...FindOnePDF..PDF download"})
                                 Finally
@@ -184,14 +184,13 @@ Partial Public Class CiteManager
     End Function
 
     Public Sub GetTextFromURL(ByRef sURL As String, ByRef sText As String, Optional ByVal sRegex As String = "")
+        ' Used to get the response from the HttpWebRequest.
+        Dim response As HttpWebResponse
         Try
             ooMyLog = AddressOf MyLog
 
             ' Used to make the HttpWebRequest.
             Dim request As HttpWebRequest
-
-            ' Used to get the response from the HttpWebRequest.
-            Dim response As HttpWebResponse
 
             Dim streamResponse As StreamReader
 
@@ -232,19 +231,20 @@ Partial Public Class CiteManager
             sText = ""
             sURL = ""
             Invoke(ooMyLog, New Object() {"Error...GetTextFromURL"})
-
+        Finally
+            If response IsNot Nothing Then response.Close()
         End Try
     End Sub
 
     Public Sub DownloadFile(ByVal sURL As String, ByVal sFileName As String)
+        ' Used to get the response from the HttpWebRequest.
+        Dim response As HttpWebResponse
+        Dim outstream As Stream
         Try
 
             ooMyLog = AddressOf MyLog
             ' Used to make the HttpWebRequest.
             Dim request As HttpWebRequest
-
-            ' Used to get the response from the HttpWebRequest.
-            Dim response As HttpWebResponse
 
             ' Create the HttpWebRequest object.
             request = CType(WebRequest.Create(sURL), HttpWebRequest)
@@ -258,7 +258,7 @@ Partial Public Class CiteManager
             ' Only an exact "application/pdf" content type is saved; anything else writes no file
             ' and raises no error.
             If response.ContentType = "application/pdf" Then
-                Dim instream, outstream As Stream
+                Dim instream As Stream
 
                 instream = response.GetResponseStream()
                 ' FileMode.Create overwrites an existing file of the same name.
@@ -282,7 +282,9 @@ Partial Public Class CiteManager
 
         Catch ex As Exception
             Invoke(ooMyLog, New Object() {"Error...DownloadFile"})
-
+        Finally
+            If outstream IsNot Nothing Then outstream.Close()
+            If response IsNot Nothing Then response.Close()
         End Try
 
     End Sub

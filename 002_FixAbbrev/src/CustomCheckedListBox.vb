@@ -155,20 +155,23 @@ Public Class CustomCheckedListBox
             Dim rectToDraw As Rectangle
             clientPoint = .PointToClient(New Point(drgevent.X, drgevent.Y))
             nIndex = .IndexFromPoint(clientPoint)
-            rectToDraw = .GetItemRectangle(nIndex)
-            rectToDraw.Height = rectToDraw.Height - 2
-            If (Control.ModifierKeys And Keys.Control) = 0 Then
-                rectToDraw = New Rectangle(0, rectToDraw.Y, .Bounds.Width, 1)
-            End If
-            color1 = Color.Brown
-            gRect = .CreateGraphics()
-            If _rectLast.Height = 0 Then
-                gRect.DrawRectangle(New Pen(color1, 1.0!), rectToDraw)
-                _rectLast = rectToDraw
-            ElseIf Not (_rectLast.Y = rectToDraw.Y) Then
-                gRect.DrawRectangle(New Pen(.BackColor, 1.0!), _rectLast)
-                gRect.DrawRectangle(New Pen(color1, 1.0!), rectToDraw)
-                _rectLast = rectToDraw
+            ' Outside any row nothing is drawn.
+            If nIndex <> ListBox.NoMatches Then
+                rectToDraw = .GetItemRectangle(nIndex)
+                rectToDraw.Height = rectToDraw.Height - 2
+                If (Control.ModifierKeys And Keys.Control) = 0 Then
+                    rectToDraw = New Rectangle(0, rectToDraw.Y, .Bounds.Width, 1)
+                End If
+                color1 = Color.Brown
+                gRect = .CreateGraphics()
+                If _rectLast.Height = 0 Then
+                    gRect.DrawRectangle(New Pen(color1, 1.0!), rectToDraw)
+                    _rectLast = rectToDraw
+                ElseIf Not (_rectLast.Y = rectToDraw.Y) Then
+                    gRect.DrawRectangle(New Pen(.BackColor, 1.0!), _rectLast)
+                    gRect.DrawRectangle(New Pen(color1, 1.0!), rectToDraw)
+                    _rectLast = rectToDraw
+                End If
             End If
 
             MyBase.OnDragOver(drgevent)

@@ -91,6 +91,29 @@ Public Class CitationTests
     End Sub
 
     <Fact>
+    Public Sub FirstAuthorWithInitialsIsFoundAndRemovedInTheFields()
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & Host.sRefRoe & "</FSCite>||(1,2)}}.")
+        Host.OnUi(Sub()
+                      Dim doc As Word.Document = Host.App.ActiveDocument
+                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(Host.sRefRoe)
+                      ' Roe's first author is given initials in Ref Manager.
+                      Globals.ThisAddIn.TaskPaneRefMan.Visible = True
+                      Dim rm As RefMan = Globals.ThisAddIn.TaskPaneRefMan.Control
+                      cm.clbDatabase.SelectedIndex = 1
+                      rm.rtbAU1.Text = "Roe, A"
+                      Host.Click(rm.lblAU1)
+                      Assert.Contains("<AU1>Roe, A</AU1>", doc.Fields(1).Code.Text)
+                      cm.clbDatabase.SetProperty(0, 4, 0)
+                      cm.FindThisReferenceInDocumentToolStripMenuItem.PerformClick()
+                      Assert.Equal(Word.WdColorIndex.wdYellow, doc.Fields(1).Highlight)
+                      Host.SetRightClickedRow(cm, 1)
+                      cm.FromDocumentToolStripMenuItem.PerformClick()
+                      Assert.Equal(" ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>", doc.Fields(1).Code.Text)
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub FixOneAbbreviationDefinesItOnceAndShortensTheRest()
         Dim cm As CiteManager = Host.CiteManagerOn("The heart rate (HR) was high. Later the heart rate  (HR) fell, heart rate rose.")
         Host.OnUi(Sub()
@@ -160,6 +183,27 @@ Public Class CitationTests
     End Sub
 
     <Fact>
+    Public Sub EachImportFormatIsTriedOnTheFieldAsItIsAndPagesBelongToTheirCitation()
+        Dim sOld As String = Host.Settings.ImportFormat
+        Host.Settings.ImportFormat = "Bad{ADDIN EN.CITE,<Cite,Author|0,Year|0,notitle,volume,pages,accession-num,SECONDARY_TITLE,authors,author}/Pages{ADDIN EN.CITE,<Cite,Author|0,Year|0,title,volume,SP-EP,accession-num,SECONDARY_TITLE,authors,author}"
+        Try
+            Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN EN.CITE <EndNote><Cite><Author>Doe</Author><Year>2009</Year><title>First.</title><SP>1</SP><EP>5</EP><authors><author>Doe, J.</author></authors></Cite><Cite><Author>Roe</Author><Year>2001</Year><title>Second.</title><authors><author>Roe, A.</author></authors></Cite></EndNote>||(1,2)}}.")
+            Host.OnUi(Sub()
+                          Dim doc As Word.Document = Host.App.ActiveDocument
+                          Host.Click(cm.lblTryAll)
+                          Dim sCode As String = doc.Fields(1).Code.Text
+                          Assert.Equal(Word.WdColorIndex.wdNoHighlight, doc.Fields(1).Highlight)
+                          Assert.Contains("<AU1>Doe</AU1>", sCode)
+                          Assert.Contains("<PG>1-5</PG>", sCode)
+                          Assert.Contains("<AU1>Roe</AU1><YR>2001</YR>", sCode)
+                          Assert.Equal(1, Regex.Matches(sCode, "<PG>1-5</PG>").Count)
+                      End Sub)
+        Finally
+            Host.Settings.ImportFormat = sOld
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ChosenImportFormatConvertsAndExportsToEndNote()
         Dim cm As CiteManager = Host.CiteManagerOn("A {{" & sEndNote & "||(Doe, 2009)}}.")
         Host.OnUi(Sub()
@@ -171,6 +215,7 @@ Public Class CitationTests
                       Assert.StartsWith(" ADDIN EN.CITE", sCode)
                       Assert.Contains("Doe", sCode)
                       Assert.DoesNotContain("<MedCite>", sCode)
+                      Assert.Contains("<dates><year>2009</year></dates>", sCode)
                       Assert.Equal(Word.WdColorIndex.wdNoHighlight, doc.Fields(1).Highlight)
                   End Sub)
     End Sub
@@ -251,14 +296,19 @@ Public Class CitationTests
 
     <Fact>
     Public Sub ImportFormatIsDesignedAndTestedOnTheSelectedField()
-        Dim cm As CiteManager = Host.CiteManagerOn("A {{" & sEndNote & "||(Doe, 2009)}}.")
+        Dim cm As CiteManager = Host.CiteManagerOn("A {{" & sEndNote.Replace("Title testing.", "Title &ndash; testing.") & "||(Doe, 2009)}}.")
         Dim sResults As String = ""
+        Dim nAfterRemove As Integer = -2
         Host.AnswerNextDialog("Cancel", Sub(f)
                                             Dim t As TestImportFormat = f
                                             t.tbRegexes.Lines = {"EN", "<Cite>", "title", "book", "secondary-title", "issue", "pages", "Year|0", "Author|0", "authors", "author"}
                                             t.btnTest.PerformClick()
                                             Host.Click(t.lblNextCit)
                                             sResults = String.Join("|", t.lbResults.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+                                            ' Removing the selected format selects the first.
+                                            Host.Click(t.lblAddImportFormat)
+                                            Host.Click(t.lblRemoveImportFormat)
+                                            nAfterRemove = t.cmbImportFormat.SelectedIndex
                                         End Sub)
         Host.OnUi(Sub()
                       Host.App.Selection.Start = 2
@@ -266,9 +316,22 @@ Public Class CitationTests
                       Host.Click(cm.lblDesignImportFormat)
                   End Sub)
         Assert.Contains("FOUND", sResults)
-        Assert.Contains("|Title testing.|", sResults)
+        Assert.Contains("|Title - testing.|", sResults)
         Assert.Contains("|Journal Name|", sResults)
         Assert.Contains("|123-4|2009|Doe|", sResults)
+        Assert.Equal(0, nAfterRemove)
+        ' On a document without fields, Restart shows nothing.
+        cm = Host.CiteManagerOn("text")
+        Dim oError As Exception = Nothing
+        Host.AnswerNextDialog("Cancel", Sub(f)
+                                            Try
+                                                CType(f, TestImportFormat).btnRestart.PerformClick()
+                                            Catch ex As Exception
+                                                oError = ex
+                                            End Try
+                                        End Sub)
+        Host.OnUi(Sub() Host.Click(cm.lblDesignImportFormat))
+        Assert.Null(oError)
     End Sub
 
 End Class

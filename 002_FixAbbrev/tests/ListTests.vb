@@ -52,6 +52,11 @@ Public Class ListTests
                       Assert.Equal(7, cm.clbDatabase.GetProperty(0, 4))
                       Assert.Equal(1, cm.clbDatabase.SelectedIndex)
                       Assert.Contains("Poe", cm.clbDatabase.GetText(1))
+                      ' A right-click on the first row selects it.
+                      Dim pt As Drawing.Point = cm.clbDatabase.GetItemRectangle(0).Location + New Drawing.Size(2, 2)
+                      Host.Raise(cm.clbDatabase, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, pt.X, pt.Y, 0))
+                      cm.CLBdatabaseMenu.Close()
+                      Assert.Equal(0, cm.clbDatabase.SelectedIndex)
                   End Sub)
     End Sub
 
@@ -63,9 +68,13 @@ Public Class ListTests
                       cm.AddRef2DBList(sNoHead)
                       cm.tsbHeadings.PerformClick()
                       cm.clbDatabase.SelectedIndex = RowTexts(cm).IndexOf("Unclassified")
-                      cm.tbEditHeading.Text = "Methods"
+                      cm.tbEditHeading.Text = "Methods (new)"
                       Host.Click(cm.lblHeadingUpdate)
-                      Assert.Contains("<Head>Methods</Head>", Host.App.ActiveDocument.Fields(1).Code.Text)
+                      Assert.Contains("<Head>Methods (new)</Head>", Host.App.ActiveDocument.Fields(1).Code.Text)
+                      ' A heading holding brackets is renamed in the fields as written.
+                      cm.tbEditHeading.Text = "Final"
+                      Host.Click(cm.lblHeadingUpdate)
+                      Assert.Contains("<Head>Final</Head>", Host.App.ActiveDocument.Fields(1).Code.Text)
                   End Sub)
     End Sub
 
@@ -121,6 +130,19 @@ Public Class ListTests
                       Assert.Equal(rows.Count, cm.clbDatabase.Items.Count)
                       Assert.Contains("<Head>Other</Head>", cm.sDB(nRoe))
                       Assert.Contains("<Head>Other</Head>", Host.App.ActiveDocument.Fields(1).Code.Text)
+                      ' Dropped onto the Other heading's row, it stands above it, under Cardio.
+                      cm.itemFromIndex = nRoe
+                      pt = cm.clbDatabase.PointToScreen(cm.clbDatabase.GetItemRectangle(nRoe - 1).Location + New Drawing.Size(2, 2))
+                      drag = New DragEventArgs(New DataObject(cm.clbDatabase.Items(nRoe)), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move)
+                      For Each sEvent As String In {"OnDragOver", "OnDragDrop"}
+                          Host.Raise(cm.clbDatabase, sEvent, drag)
+                      Next
+                      nRoe = RowTexts(cm).FindIndex(Function(s) s.Contains("Roe"))
+                      Assert.Equal("Cardio", cm.clbDatabase.GetText(nRoe - 1))
+                      Assert.Contains("<Head>Cardio</Head>", cm.sDB(nRoe))
+                      ' A drag over the empty space below the last row draws no marker.
+                      pt = cm.clbDatabase.PointToScreen(New Drawing.Point(2, cm.clbDatabase.GetItemRectangle(cm.clbDatabase.Items.Count - 1).Bottom + 2))
+                      Host.Raise(cm.clbDatabase, "OnDragOver", New DragEventArgs(New DataObject("x"), 0, pt.X, pt.Y, DragDropEffects.Move, DragDropEffects.Move))
                   End Sub)
     End Sub
 
@@ -138,10 +160,10 @@ Public Class ListTests
         Host.OnUi(Sub()
                       cm.AddRef2DBList(Host.sRefRoe)
                       cm.AddRef2DBList(Host.sRefDoe)
-                      cm.tsbSortYearAscending.PerformClick()
+                      cm.tsbSortYear.PerformClick()
                       Assert.Equal("2009 Doe|2001 Roe", Rows(cm))
                       Assert.Contains("<AU1>Doe</AU1>", cm.sDB(0))
-                      cm.tsbSortYear.PerformClick()
+                      cm.tsbSortYearAscending.PerformClick()
                       Assert.Equal("2001 Roe|2009 Doe", Rows(cm))
                       cm.AddRef2DBList(Host.sRefDoe.Replace("2009", "2015").Replace("Doe", "Zed"))
                       cm.tsbRefresh.PerformClick()
@@ -164,6 +186,11 @@ Public Class ListTests
                       Host.Click(cm.lblRemoveSearch)
                       Assert.Equal(0, cm.clbDatabase.GetProperty(1, 6))
                       Assert.Equal("", cm.tbCLBSearch.Text)
+                      ' A word that is no valid pattern, while it is typed, leaves the list as it is.
+                      cm.tbCLBSearch.Text = "( roe"
+                      cm.tbCLBSearch_TextChanged()
+                      Assert.False(cm.clbDatabase.bHoldRefresh)
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(1, 6))
                   End Sub)
     End Sub
 

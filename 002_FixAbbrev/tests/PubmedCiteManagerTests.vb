@@ -29,6 +29,10 @@ Public Class PubmedCiteManagerTests
                       cm.tsbPMID.PerformClick()
                       Assert.Equal(5, cm.clbDatabase.Items.Count)
                       Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("<AU1>Roe</AU1><YR>2001</YR>") AndAlso s.Contains("<TI>Another study.</TI>"))
+                      ' A record with more than fifty authors keeps them all.
+                      Clipboard.SetText("51515151")
+                      cm.tsbPMID.PerformClick()
+                      Assert.Contains(cm.sDB.Cast(Of String), Function(s) s.Contains("Member51"))
                   End Sub)
     End Sub
 
@@ -55,8 +59,16 @@ Public Class PubmedCiteManagerTests
         Dim cm As CiteManager = BothPanes("text", "paper.docx").Item2
         Dim sPdf As String = IO.Path.Combine(Host.App.ActiveDocument.Path, "References", "2009Doe.pdf")
         Host.OnUi(Sub()
-                      cm.AddRef2DBList(Host.sRefDoe)
+                      cm.AddRef2DBList(Host.sRefDoe.Replace("Title testing.", "Title testing [letter]."))
                       cm.AddRef2DBList(Host.sRefRoe)
+                      ' Only the highlighted row is checked.
+                      cm.clbDatabase.SetProperty(0, 4, 0)
+                      cm.clbDatabase.SelectedIndex = 1
+                      cm.CheckToolStripMenuItem.PerformClick()
+                  End Sub)
+        Host.WaitFor(Function() cm.clbDatabase.GetProperty(1, 4) = 4 AndAlso Not cm.t.IsAlive)
+        Host.OnUi(Sub()
+                      Assert.Equal(0, cm.clbDatabase.GetProperty(0, 4))
                       cm.CheckAllToolStripMenuItem.PerformClick()
                   End Sub)
         Host.WaitFor(Function() cm.clbDatabase.GetProperty(1, 4) = 4 AndAlso cm.clbDatabase.GetProperty(0, 2) = 1)
@@ -72,13 +84,16 @@ Public Class PubmedCiteManagerTests
         Dim cm As CiteManager = BothPanes("text").Item2
         IO.File.Delete("\2009Doe.pdf")
         Host.AnswerNextDialog("OK")
+        Dim nMark As Integer
         Host.OnUi(Sub()
                       cm.AddRef2DBList(Host.sRefDoe)
+                      nMark = cm.clbDatabase.GetProperty(0, 4)
                       cm.CheckAllToolStripMenuItem.PerformClick()
                   End Sub)
         Host.WaitFor(Function() Not cm.t.IsAlive)
         Assert.False(IO.File.Exists("\2009Doe.pdf"))
-        Host.OnUi(Sub() Assert.Equal(0, cm.clbDatabase.GetProperty(0, 4)))
+        ' No row was searched: its mark is as it was.
+        Host.OnUi(Sub() Assert.Equal(nMark, cm.clbDatabase.GetProperty(0, 4)))
     End Sub
 
     <Fact>

@@ -15,15 +15,29 @@ Public Class RefManTests
                       Assert.Equal("Title testing.", rm.rtbTI.Text)
                       Assert.Equal("12345667", rm.lblPMID.Text)
                       Assert.Equal("Doe J.Title testing.Journal Name.22;2009:123-4", rm.rtbFormatted.Text)
+                      ' The document is not saved: the study name alone is copied.
+                      Host.Raise(rm.lblStudyName, "OnDoubleClick", EventArgs.Empty)
+                      Assert.Equal("2009Doe", Clipboard.GetText())
                       rm.rtbTI.Text = "Edited title."
+                      rm.rtbNotes.Text = "see C:\refs {x}"
                       Host.Click(rm.lblAU1)
                       Assert.Equal("[2009 Doe] Edited title.", cm.clbDatabase.GetText(0))
                       Assert.Contains("<TI>Edited title.</TI>", cm.sDB(0))
+                      Assert.Contains("<AUS><AU>Doe, J.</AU></AUS>", cm.sDB(0))
                       Dim sCode As String = Host.App.ActiveDocument.Fields(1).Code.Text
                       Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", sCode)
                       rm.rtbTI.Text = "Edited again."
                       Host.Click(rm.lblAU1)
                       Assert.Contains("<TI>Edited again.</TI>", Host.App.ActiveDocument.Fields(1).Code.Text)
+                      ' Loaded again, the notes read as typed; a first author given initials is still found in the field.
+                      cm.clbDatabase.SelectedIndex = 1
+                      cm.clbDatabase.SelectedIndex = 0
+                      Assert.Equal("see C:\refs {x}", rm.rtbNotes.Text)
+                      rm.rtbAU1.Text = "Doe, J"
+                      Host.Click(rm.lblAU1)
+                      rm.rtbTI.Text = "Edited with initials."
+                      Host.Click(rm.lblAU1)
+                      Assert.Contains("<TI>Edited with initials.</TI>", Host.App.ActiveDocument.Fields(1).Code.Text)
                   End Sub)
     End Sub
 
