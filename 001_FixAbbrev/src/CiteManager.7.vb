@@ -151,14 +151,16 @@ Partial Public Class CiteManager
             Try
 
                 Dim clbOneRef As New CustomCheckedListBox
-
-                For Each itm In clbDatabase.Items
-                    clbOneRef.Items.Add(itm)
-                Next
                 Dim sDB2 As New ArrayList
-                For Each itm In sDB
-                    sDB2.Add(itm)
-                Next
+                ' The copies are made on the pane's thread, which owns the list.
+                Me.Invoke(New MethodInvoker(Sub()
+                                                For Each itm In clbDatabase.Items
+                                                    clbOneRef.Items.Add(itm)
+                                                Next
+                                                For Each itm In sDB
+                                                    sDB2.Add(itm)
+                                                Next
+                                            End Sub))
 
                 For i = 0 To clbOneRef.Items.Count - 1
                     Dim sPMID As String

@@ -74,7 +74,9 @@ Partial Public Class CiteManager
         Try
             If doc.Fields.Count = 0 Then Exit Sub
             Dim fld As Field
-            For Each fld In doc.Fields
+            ' Backwards, so a field deleted here does not shift the ones still to come.
+            For nField As Integer = doc.Fields.Count To 1 Step -1
+                fld = doc.Fields(nField)
                 RemoveRefFromField(fld, nIndex)
             Next
         Catch ex As System.Exception
@@ -94,7 +96,8 @@ Partial Public Class CiteManager
             For i As Integer = 0 To clbDatabase.Items.Count - 1
                 If clbDatabase.GetProperty(i, 4) = 7 Then
                     Dim fld As Field
-                    For Each fld In sel.Fields
+                    For nField As Integer = sel.Fields.Count To 1 Step -1
+                        fld = sel.Fields(nField)
                         RemoveRefFromField(fld, i)
                     Next
                 End If

@@ -206,7 +206,8 @@ Public Class DesignCitationFormat
             Dim aryIndvAuthors() As String = Regex.Split(sAuthorsSeparated, "</AU>")
             Dim sEtAl As String = ""
             Dim iNumberAuthors As Integer
-            If iMaxAu > 0 And aryIndvAuthors.Count > iMaxAllowed Then
+            ' The split leaves an empty last element after the final </AU>, so Count - 1 is the author count.
+            If iMaxAu > 0 And aryIndvAuthors.Count - 1 > iMaxAllowed Then
                 iNumberAuthors = iMaxAu
                 sEtAl = "et. al."
             Else

@@ -299,6 +299,10 @@ Public Class ImportReferenceList
                             sTI = ""
                             sAB = ""
                             sPST = ""
+                            sVO = ""
+                            sPG = ""
+                            sYR = ""
+                            sTA = ""
                         End If
                     Case "DP"
                         sYR = Regex.Match(sLine, "^DP  - (\d+)").Groups(1).Value '2004

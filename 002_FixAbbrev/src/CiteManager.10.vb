@@ -150,16 +150,17 @@ Partial Public Class CiteManager
 
                 ' The worker loops over copies of the list items and sDB, so changes on the UI
                 ' thread do not move the items under the loop; item N must still match sDB entry
-                ' N.
+                ' N. The copies are made on the pane's thread, which owns the list.
                 Dim pubcheck_clb As New CustomCheckedListBox
-                For Each obj As Object In clbDatabase.Items
-                    pubcheck_clb.Items.Add(obj)
-                Next
-
                 Dim sMergedDB2 As New ArrayList
-                For Each obj As Object In sDB
-                    sMergedDB2.Add(obj)
-                Next
+                Me.Invoke(New MethodInvoker(Sub()
+                                                For Each obj As Object In clbDatabase.Items
+                                                    pubcheck_clb.Items.Add(obj)
+                                                Next
+                                                For Each obj As Object In sDB
+                                                    sMergedDB2.Add(obj)
+                                                Next
+                                            End Sub))
                 Dim nID As Integer
                 Dim sPMID As String
 
@@ -252,7 +253,8 @@ Partial Public Class CiteManager
                 OneCriteria = ""
                 ' The parsing is skipped on a failed request, and the function returns "".
                 GoTo getout
-
+            Finally
+                If myWebResponse IsNot Nothing Then myWebResponse.Close()
             End Try
 
             ' MEDLINE text wraps long fields onto lines indented by six spaces, so each wrap is

@@ -131,9 +131,10 @@ Partial Public Class CiteManager
                 If doc.Fields.Count = 0 Then
                     Exit Sub
                 End If
-                ' An exception in any field stops the loop, so later fields keep the reference.
-                For Each fld In doc.Fields
-
+                ' An exception in any field stops the loop, so later fields keep the reference. The walk
+                ' is backwards, so a field deleted here does not shift the ones still to come.
+                For nField As Integer = doc.Fields.Count To 1 Step -1
+                    fld = doc.Fields(nField)
                     RemoveRefFromField(fld, nIndex)
                 Next
             Catch ex As Exception
@@ -160,7 +161,8 @@ Partial Public Class CiteManager
                 If clbDatabase.GetProperty(nIndex, CustomCheckedListBox.DataIndex.HighlightColorIndex) = 7 Then
                     '''
                     ''' Select the field, then call RemoveRefFromField()
-                    For Each fld In sele.Fields
+                    For nField As Integer = sele.Fields.Count To 1 Step -1
+                        fld = sele.Fields(nField)
                         RemoveRefFromField(fld, nIndex)
                     Next
                 End If

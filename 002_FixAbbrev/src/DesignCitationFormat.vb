@@ -230,7 +230,8 @@ Public Class DesignCitationFormat
             sAuthor = Regex.Split(sAuthors, "</AU>")
             Dim nAuthorOut As Integer
             Dim sTmp As String = ""
-            If nFirstAuthor > 0 And sAuthor.Count > nLastAuthor Then
+            ' The split leaves an empty last element after the final </AU>, so Count - 1 is the author count.
+            If nFirstAuthor > 0 And sAuthor.Count - 1 > nLastAuthor Then
                 nAuthorOut = nFirstAuthor
                 sTmp = "et. al."
             Else

@@ -303,6 +303,10 @@ Public Class ImportReferenceList
                             sTI = ""
                             sAB = ""
                             sPST = ""
+                            sVO = ""
+                            sPG = ""
+                            sYR = ""
+                            sSO = ""
                         End If
                     Case "DP"
                         ' Keeps only the leading digits of the date, so "2001 Mar 3" gives "2001".
