@@ -245,6 +245,24 @@ Public Class CitationTests
     End Sub
 
     <Fact>
+    Public Sub ReferenceWithoutAuthorsIsListedInAStyleWithoutAuthors()
+        Dim sOld As String = Host.Settings.CitationFormat
+        Host.Settings.CitationFormat = sOld & "/Plain{TI JN.}{<AU2, YR>}{}"
+        Try
+            Dim sNoAuthors As String = Host.sRefDoe.Replace("<AUS><AU>Doe, J.</AU></AUS>", "<AUS></AUS>")
+            Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & sNoAuthors & "</FSCite>||(x)}}." & vbCr & "{{ ADDIN FS.REFLIST ||}}")
+            Host.OnUi(Sub()
+                          cm.AddRef2DBList(sNoAuthors)
+                          cm.cmbCitationFormat.SelectedItem = "Plain"
+                          cm.tsbUpdate.PerformClick()
+                          Assert.Contains("Title testing", Host.App.ActiveDocument.Fields(2).Result.Text)
+                      End Sub)
+        Finally
+            Host.Settings.CitationFormat = sOld
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CitationStylesAreDesignedAddedSavedAndRemoved()
         Dim cm As CiteManager = Host.CiteManagerOn("text")
         Host.AnswerNextDialog("OK", Sub(f)
