@@ -28,8 +28,8 @@ Partial Public Class CiteManager
             Dim sHeading As String = ""
             ListIt = itemToIndex - 1
             ' Walks back from the row above the drop point, where the entry will stand, to the
-            ' nearest row whose property 1 is 0, which marks a heading row. The moved entry is retagged with that heading before the list is
-            ' reordered.
+            ' nearest row whose property 1 is 0, which marks a heading row. The moved entry is
+            ' retagged with that heading before the list is reordered.
             While ListIt >= 0
                 If clbDatabase.GetProperty(ListIt, 1) = 0 Then
                     sHeading = clbDatabase.GetText(ListIt)
