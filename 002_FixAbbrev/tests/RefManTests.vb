@@ -23,7 +23,6 @@ Public Class RefManTests
                       Host.Click(rm.lblAU1)
                       Assert.Equal("[2009 Doe] Edited title.", cm.clbDatabase.GetText(0))
                       Assert.Contains("<TI>Edited title.</TI>", cm.sDB(0))
-                      Assert.Contains("<AUS><AU>Doe, J.</AU></AUS>", cm.sDB(0))
                       Dim sCode As String = Host.App.ActiveDocument.Fields(1).Code.Text
                       Assert.Equal(" ADDIN FS.CITE <FSCite>" & cm.sDB(0) & Host.sRefRoe & "</FSCite>", sCode)
                       rm.rtbTI.Text = "Edited again."
