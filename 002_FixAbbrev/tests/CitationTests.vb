@@ -223,11 +223,17 @@ Public Class CitationTests
     <Fact>
     Public Sub LetterFirstStyleKeepsItsFirstWordAndRemovingItSelectsTheFirstStyle()
         Dim sOld As String = Host.Settings.CitationFormat
-        Host.Settings.CitationFormat = sOld & "/Mine{AU1. TI.}{<AU2, YR>}{}"
+        Host.Settings.CitationFormat = sOld & "/Mine{AU1. TI.}{<AU2, YR>}{}/Plain{TI JN.}{<AU2, YR>}{}"
+        Dim sNoAuthors As String = Host.sRefRoe.Replace("<AUS><AU>Roe, A.</AU></AUS>", "<AUS></AUS>")
         Try
-            Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(x)}}.")
+            Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & Host.sRefDoe & "</FSCite>||(x)}} b {{ ADDIN FS.CITE <FSCite>" & sNoAuthors & "</FSCite>||(y)}}." & vbCr & "{{ ADDIN FS.REFLIST ||}}")
             Host.OnUi(Sub()
                           cm.AddRef2DBList(Host.sRefDoe)
+                          cm.AddRef2DBList(sNoAuthors)
+                          ' A reference without authors is listed in a style that has no AU.
+                          cm.cmbCitationFormat.SelectedItem = "Plain"
+                          cm.tsbUpdate.PerformClick()
+                          Assert.Contains("Another study", Host.App.ActiveDocument.Fields(3).Result.Text)
                           cm.cmbCitationFormat.SelectedItem = "Mine"
                           cm.tsbUpdate.PerformClick()
                           Assert.Equal("Doe, 2009", Host.App.ActiveDocument.Fields(1).Result.Text)
@@ -238,24 +244,6 @@ Public Class CitationTests
                           Assert.Equal("JAMA", cm.cmbCitationFormat.Text)
                           cm.tsbUpdate.PerformClick()
                           Assert.Equal("1", Host.App.ActiveDocument.Fields(1).Result.Text)
-                      End Sub)
-        Finally
-            Host.Settings.CitationFormat = sOld
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ReferenceWithoutAuthorsIsListedInAStyleWithoutAuthors()
-        Dim sOld As String = Host.Settings.CitationFormat
-        Host.Settings.CitationFormat = sOld & "/Plain{TI JN.}{<AU2, YR>}{}"
-        Try
-            Dim sNoAuthors As String = Host.sRefDoe.Replace("<AUS><AU>Doe, J.</AU></AUS>", "<AUS></AUS>")
-            Dim cm As CiteManager = Host.CiteManagerOn("A {{ ADDIN FS.CITE <FSCite>" & sNoAuthors & "</FSCite>||(x)}}." & vbCr & "{{ ADDIN FS.REFLIST ||}}")
-            Host.OnUi(Sub()
-                          cm.AddRef2DBList(sNoAuthors)
-                          cm.cmbCitationFormat.SelectedItem = "Plain"
-                          cm.tsbUpdate.PerformClick()
-                          Assert.Contains("Title testing", Host.App.ActiveDocument.Fields(2).Result.Text)
                       End Sub)
         Finally
             Host.Settings.CitationFormat = sOld
