@@ -474,7 +474,6 @@ Partial Public Class CiteManager
     End Function
     Public Sub FS2EN(ByRef sText As String)
         Try
-            Dim sYear As String = ""
             sText = Regex.Replace(sText, "<MedCite>", "<Cite ExcludeYear=""1"">")
             ' Tag names are rewritten before the wrappers below are inserted, because those
             ' inserts look for the renamed closing tags.
@@ -485,7 +484,7 @@ Partial Public Class CiteManager
             sText = Regex.Replace(sText, "</title>", "</title></titles><periodical>")
             sText = Regex.Replace(sText, "</full-title>", "</full-title></periodical>")
             ' Each citation's dates take the year from its own <Year>, which comes before its volume.
-            sText = Regex.Replace(sText, "(<Year>(.*?)</Year>.*?)</volume>", "$1</volume><dates><year>$2" + sYear + "</year></dates><urls></urls></record>")
+            sText = Regex.Replace(sText, "(<Year>(.*?)</Year>.*?)</volume>", "$1</volume><dates><year>$2</year></dates><urls></urls></record>")
         Catch ex As Exception
             MyLog("Error...FS2EN")
         End Try

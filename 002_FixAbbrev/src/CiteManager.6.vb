@@ -411,10 +411,6 @@ Partial Public Class CiteManager
     End Function
     Public Sub FS2EN(ByRef sText As String)
         Try
-            Dim sYear As String
-            sYear = ""
-
-
             ' This must come before the tag mapping, which leaves a tag with attributes unchanged.
             ' Without it the opening tag would become a plain "<Cite>" and lose ExcludeYear.
             sText = Regex.Replace(sText, "<MedCite>", "<Cite ExcludeYear=""1"">")
@@ -432,7 +428,7 @@ Partial Public Class CiteManager
             sText = Regex.Replace(sText, "</full-title>", "</full-title></periodical>")
 
             ' Each citation's dates take the year from its own <Year>, which comes before its volume.
-            sText = Regex.Replace(sText, "(<Year>(.*?)</Year>.*?)</volume>", "$1</volume><dates><year>$2" & sYear & "</year></dates><urls></urls></record>")
+            sText = Regex.Replace(sText, "(<Year>(.*?)</Year>.*?)</volume>", "$1</volume><dates><year>$2</year></dates><urls></urls></record>")
 
         Catch ex As Exception
             MyLog("Error...FS2EN")
