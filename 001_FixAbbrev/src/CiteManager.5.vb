@@ -477,6 +477,8 @@ Partial Public Class CiteManager
         End Try
     End Sub
     Sub UpdateReferenceInDocumentAUTIYR(ByVal sAU1 As String, ByVal sYR As String, ByVal sTI As String, ByVal nIndex As Integer, ByVal _bTrackRev As Boolean)
+        ' Cut at its last comma, as each citation's first author is below.
+        sAU1 = Regex.Replace(sAU1, "(.*),.*", "$1")
         Dim wd As Word.Application
         wd = Globals.ThisAddIn.Application
         Dim d As Word._Document = wd.ActiveDocument
@@ -525,7 +527,7 @@ Partial Public Class CiteManager
                                 ' Author, year and title must all match exactly. The matching
                                 ' citation is replaced by record sDB(nIndex) and the rest are kept
                                 ' as they are.
-                                If sCiteYR = sYR And sCiteAU1 = Regex.Replace(sAU1, "(.*),.*", "$1") And sCiteTI = sTI Then
+                                If sCiteYR = sYR And sCiteAU1 = sAU1 And sCiteTI = sTI Then
                                     sCurCite = sDB(nIndex)
                                     chkfield = True
                                 End If

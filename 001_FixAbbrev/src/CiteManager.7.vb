@@ -538,6 +538,8 @@ Partial Public Class CiteManager
                     If i < 0 Then Exit Sub
                     sR = sDB(i)
                     sAU1 = Regex.Match(sR, "<AU1>(.*)</AU1>").Groups(1).Value
+                    ' Cut at its last comma, as each citation's first author is below.
+                    sAU1 = Regex.Replace(sAU1, "(.*),.*", "$1")
                     sTI = Regex.Match(sR, "<TI>(.*)</TI>").Groups(1).Value
                     sYR = Regex.Match(sR, "<YR>(.*)</YR>").Groups(1).Value
                     For Each field In Doc1.Fields
@@ -563,7 +565,7 @@ Partial Public Class CiteManager
                                             ' A match needs the year, first author and title to be
                                             ' exactly equal. The first matching record highlights
                                             ' the field and stops the search in that field.
-                                            If ch = sYR And sAU1_2 = Regex.Replace(sAU1, "(.*),.*", "$1") And sTI2 = sTI Then
+                                            If ch = sYR And sAU1_2 = sAU1 And sTI2 = sTI Then
                                                 field.Result.HighlightColorIndex = WdColorIndex.wdYellow
                                                 Exit For
                                             End If

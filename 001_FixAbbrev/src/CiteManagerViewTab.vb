@@ -115,6 +115,8 @@ Partial Public Class CiteManager
         Try
             sCite = sDB(nIndex)
             sAU1 = System.Text.RegularExpressions.Regex.Match(sCite, "<AU1>(.*)</AU1>").Groups(1).Value
+            ' Cut at its last comma, as each found first author is below.
+            sAU1 = System.Text.RegularExpressions.Regex.Replace(sAU1, "(.*),.*", "$1")
             sYR = System.Text.RegularExpressions.Regex.Match(sCite, "<YR>(.*)</YR>").Groups(1).Value
             sTI = System.Text.RegularExpressions.Regex.Match(sCite, "<TI>(.*)</TI>").Groups(1).Value
             sFound = ""
@@ -144,7 +146,7 @@ Partial Public Class CiteManager
                             sFoundTI = System.Text.RegularExpressions.Regex.Match(sCite, "<TI>(.*)</TI>").Groups(1).Value
                             ' Every citation matching year, first author and title is dropped, so
                             ' duplicates within one field all go.
-                            If sFoundYR = sYR And sFoundAU1 = System.Text.RegularExpressions.Regex.Replace(sAU1, "(.*),.*", "$1") And sFoundTI = sTI Then
+                            If sFoundYR = sYR And sFoundAU1 = sAU1 And sFoundTI = sTI Then
                                 sCite = "" 'the reference is removed
                                 bOK = True
                             End If

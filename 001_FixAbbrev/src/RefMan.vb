@@ -194,6 +194,8 @@ Public Class RefMan
 
         oWord = Globals.ThisAddIn.Application
         oDoc = oWord.ActiveDocument
+        ' The stored first author is cut at its last comma, as each field's is below.
+        Dim sAU1Cut As String = Regex.Replace(sAU1, "(.*),.*", "$1")
         If oDoc.Fields.Count <> 0 Then
             For Each oField In oDoc.Fields
                 bMatch = False
@@ -217,8 +219,8 @@ Public Class RefMan
                             sFullRef = "<MedCite" & sFullRef
                             'Need to test to see if this reference is the one we're updating
                             nsAU1 = Regex.Match(sFullRef, "<AU1>(.*)</AU1>").Groups(1).Value
-                            ' The field's first author, and below the stored one, are cut to the
-                            ' text before the last comma, so "Smith, J" is compared as "Smith".
+                            ' The field's first author is cut to the text before its last comma
+                            ' before comparing, so "Smith, J" is compared as "Smith".
                             If Regex.IsMatch(nsAU1, ",") Then
                                 nsAU1 = Regex.Match(nsAU1, "(.*),").Groups(1).Value
                             End If
@@ -227,7 +229,7 @@ Public Class RefMan
                             ' Matching uses the values kept from the last load or save, not the
                             ' edited boxes, so a reference is still found after its author, year
                             ' or title has been changed here.
-                            If nsYR = sYR And nsAU1 = Regex.Replace(sAU1, "(.*),.*", "$1") And nsTI = sTI Then
+                            If nsYR = sYR And nsAU1 = sAU1Cut And nsTI = sTI Then
                                 sFullRef = UpdateRef()
                                 bMatch = True
                             End If

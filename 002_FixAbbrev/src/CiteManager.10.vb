@@ -536,6 +536,8 @@ getout:
                     End If
                     sMedCite = sDB.Item(nID)
                     sAU1 = Regex.Match(sMedCite, "<AU1>(.*)</AU1>").Groups(1).Value
+                    ' Cut at its last comma, as each citation's first author is below.
+                    sAU1 = Regex.Replace(sAU1, "(.*),.*", "$1")
                     sTI = Regex.Match(sMedCite, "<TI>(.*)</TI>").Groups(1).Value
                     sYR = Regex.Match(sMedCite, "<YR>(.*)</YR>").Groups(1).Value
 
@@ -560,7 +562,7 @@ getout:
                                             sTI_Ref = Regex.Match(sMedCite, "<TI>(.*)</TI>").Groups(1).Value
                                             ' A field is highlighted only when the year, first
                                             ' author and title all match exactly.
-                                            If sYR_Ref = sYR And sAU1_Ref = Regex.Replace(sAU1, "(.*),.*", "$1") And sTI_Ref = sTI Then
+                                            If sYR_Ref = sYR And sAU1_Ref = sAU1 And sTI_Ref = sTI Then
 
                                                 myField.Result.HighlightColorIndex = Microsoft.Office.Interop.Word.WdColorIndex.wdYellow
 

@@ -184,6 +184,8 @@ Partial Public Class CiteManager
             db = sDB(nIndex)
             Dim au, yr, ti, tmpStr As String
             au = Regex.Match(db, "<AU1>(.*)</AU1>").Groups(1).Value
+            ' Cut at its last comma, as each found first author is below.
+            au = Regex.Replace(au, "(.*),.*", "$1")
             yr = Regex.Match(db, "<YR>(.*)</YR>").Groups(1).Value
             ti = Regex.Match(db, "<TI>(.*)</TI>").Groups(1).Value
             Dim sCode As String
@@ -224,14 +226,14 @@ Partial Public Class CiteManager
                             If Regex.IsMatch(tmpStr, ",") Then
                                 ' The greedy pattern keeps everything before the last comma, e.g.
                                 ' "Smith, J" gives "Smith" and "Smith, J, K" gives "Smith, J";
-                                ' that is compared with the list entry's AU1 cut the same way.
+                                ' that is compared with the list entry's AU1, cut the same way above.
                                 tmpStr = Regex.Match(tmpStr, "(.*),").Groups(1).Value
                             End If
 
                             Dim _yr, _ti As String
                             _yr = Regex.Match(str, "<YR>(.*)</YR>").Groups(1).Value
                             _ti = Regex.Match(str, "<TI>(.*)</TI>").Groups(1).Value
-                            If _yr = yr And tmpStr = Regex.Replace(au, "(.*),.*", "$1") And _ti = ti Then
+                            If _yr = yr And tmpStr = au And _ti = ti Then
                                 str = ""
                                 IsFound = True
                             End If

@@ -396,6 +396,8 @@ Partial Public Class CiteManager
         End Try
     End Sub
     Public Sub UpdateReferenceInDocumentAUTIYR(ByVal sAU1 As String, ByVal sYR As String, ByVal sTI As String, ByVal nIndex As Integer, ByVal _bTrackRev As Boolean)
+        ' Cut at its last comma, as each citation's first author is below.
+        sAU1 = Regex.Replace(sAU1, "(.*),.*", "$1")
         Dim oWordDoc As Word.Document
         Dim oWordApp As Word.Application = Globals.ThisAddIn.Application
         oWordDoc = oWordApp.ActiveDocument
@@ -439,7 +441,7 @@ Partial Public Class CiteManager
                                     ' All three of year, first author and title must match
                                     ' exactly. The matching block is replaced by the sDB entry and
                                     ' the others are kept in order.
-                                    If sCite3 = sYR And sAU1ref = Regex.Replace(sAU1, "(.*),.*", "$1") And sWrapBefore = sTI Then
+                                    If sCite3 = sYR And sAU1ref = sAU1 And sWrapBefore = sTI Then
                                         sCite1 = sDB(nIndex)
                                         bFound = True
                                     End If
