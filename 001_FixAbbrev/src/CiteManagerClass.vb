@@ -443,6 +443,7 @@ Partial Public Class CiteManager
             Next
 
         Catch ex As Exception
+            Me.MyLog("Error...MoveSelectedHereToolStripMenuItem_Click")
         Finally
             Me.clbDatabase.bHoldRefresh = False
 

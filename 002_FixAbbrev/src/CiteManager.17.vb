@@ -375,6 +375,7 @@ Partial Public Class CiteManager
                 End If
             Next i
         Catch ex As Exception
+            MyLog("Error...MoveSelectedHereToolStripMenuItem_Click")
         Finally
             ' bHoldRefresh is released in Finally so a failed move does not leave the list held.
             clbDatabase.bHoldRefresh = False
