@@ -417,7 +417,6 @@ Partial Public Class CiteManager
     Private Sub AddSubDir(ByVal oDir As System.IO.DirectoryInfo, ByVal oNode As TreeNode, ByVal nNamesCount As Integer, ByRef sNames() As String)
         Dim bFound As Boolean
         Try
-            Dim dir As DirectoryInfo
             Dim NewNode As TreeNode
             Dim RootFiles() As FileInfo
             Dim DirectoryList() As DirectoryInfo

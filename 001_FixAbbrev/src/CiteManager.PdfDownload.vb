@@ -4,7 +4,6 @@ Imports System.Text.RegularExpressions
 Imports Word = Microsoft.Office.Interop.Word
 Imports System.Windows.Forms
 Imports System.Drawing
-Imports CustomUserControls
 
 Partial Public Class CiteManager
     Inherits System.Windows.Forms.UserControl
