@@ -280,7 +280,7 @@ Partial Public Class CiteManager
 
         Try
 
-            Dim sAuthor, sYear, sJournal, sTitle, sPages, sVolume, sAccNum, sNote As String
+            Dim sAuthor, sYear, sJournal, sTitle, sPages, sVolume, sAccNum As String
 
             sAuthor = ""
             sYear = ""

@@ -5,7 +5,6 @@ Imports System.CodeDom
 Imports Microsoft.Win32
 Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
-Imports BibUtils
 
 
 Partial Public Class CiteManager

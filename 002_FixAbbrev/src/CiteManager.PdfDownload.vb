@@ -292,7 +292,6 @@ Partial Public Class CiteManager
 
     Public Sub OpenPDF(Optional ByVal bInside As Boolean = False)
         Try
-            Dim sRegex As String
 
             Dim doc As Word.Document
 

@@ -146,9 +146,7 @@ Public Class CustomCheckedListBox
     ''' </summary>
     Protected Overrides Sub OnDragOver(ByVal drgevent As System.Windows.Forms.DragEventArgs)
         With Me
-            Const nDragArrow As Integer = 20             '20 pixels arrow width
-            Dim cPointLast As Point
-            Dim gRect, rect2 As System.Drawing.Graphics
+            Dim gRect As System.Drawing.Graphics
             Dim color1 As Color
             Dim clientPoint As Point
             Dim nIndex As Integer
@@ -320,13 +318,12 @@ Public Class CustomCheckedListBox
     Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)
         If Me.bHoldRefresh Then Exit Sub
 
-        Dim txt, formattedText As String
+        Dim txt As String
         Dim bContinuationHeading As Boolean
         With Me
             ' Rows measured at height 0, meaning collapsed reference rows, are skipped here.
             If e.Bounds.Height = 0 Then Exit Sub
 
-            Dim bmp As System.Drawing.Bitmap
             Dim nIndex As Integer
             Dim bHeading As Byte
 
@@ -517,7 +514,6 @@ Public Class CustomCheckedListBox
     Protected Overrides Sub OnMeasureItem(ByVal e As MeasureItemEventArgs)
         With Me
 
-            Dim nFontSpec As Integer
             Dim bHeading As Boolean
             Dim bContinuationHeading As Boolean
 
@@ -535,7 +531,7 @@ Public Class CustomCheckedListBox
                     e.ItemHeight = Me.FontHeight * 2
                 ElseIf .Lines > 2 Then
                     Dim grfx As Graphics
-                    Dim dblWidth, dblNoLines, dblFontHeight As Single
+                    Dim dblWidth, dblNoLines As Single
                     Dim bHasPDF, bHasPMID As Byte
                     Dim sf As New StringFormat
                     Dim size As System.Drawing.SizeF

@@ -49,12 +49,10 @@ Public Class CustomListBox
     ''' "&lt;H&gt;A:B" is a heading, and "lib\refs.enl" shows "refs.enl".
     ''' </summary>
     Protected Overrides Sub OnDrawItem(ByVal e As System.Windows.Forms.DrawItemEventArgs)
-        Dim bmp As System.Drawing.Bitmap
         Dim txt As String
         Dim nType As Integer = 0
         Dim rect As Rectangle
         Dim nTop As Integer
-        Dim bContinuationHeading As Boolean
         If Me.Items.Count > 0 And e.Index > -1 Then
             txt = Me.GetItemText(Me.Items(e.Index))
         Else
