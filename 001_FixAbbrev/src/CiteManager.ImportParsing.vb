@@ -213,15 +213,15 @@ Partial Public Class CiteManager
                             Dim b As Byte() = System.Text.Encoding.Unicode.GetBytes(f.Data)
                             Dim fld As String = System.Text.Encoding.Default.GetString(b)
                             ' Characters C2 and C3 are UTF-8 lead bytes for code points 0080 to
-                            ' 00FF, so each such pair is handed to MatchEvaluator2.
-                            fld = Regex.Replace(fld, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf MatchEvaluator2))
+                            ' 00FF, so each such pair is handed to Utf8PairEvaluator.
+                            fld = Regex.Replace(fld, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf Utf8PairEvaluator))
                             ' The field is rewritten as a plain EN.CITE field that carries its
                             ' data inline in the code text.
                             f.Code.Text = " ADDIN EN.CITE " & fld
                         ElseIf Regex.IsMatch(sFld, "ADDIN EN.CITE") = True And f.Code.Fields.Count > 0 Then
                             Dim b As Byte() = System.Text.Encoding.Unicode.GetBytes(f.Code.Fields(1).Data)
                             Dim fld As String = System.Text.Encoding.Default.GetString(b)
-                            fld = Regex.Replace(fld, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf MatchEvaluator2))
+                            fld = Regex.Replace(fld, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf Utf8PairEvaluator))
                             f.Code.Text = " ADDIN EN.CITE " & fld
                         End If
                     Catch ex As Exception
@@ -246,7 +246,7 @@ Partial Public Class CiteManager
 
                         Dim b As Byte() = System.Text.Encoding.Unicode.GetBytes(fld.Data)
                         Dim fStr As String = System.Text.Encoding.Default.GetString(b)
-                        fStr = Regex.Replace(fStr, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf MatchEvaluator2))
+                        fStr = Regex.Replace(fStr, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf Utf8PairEvaluator))
                         fld.Code.Text = " ADDIN EN.CITE " & fStr
                     Catch ex As Exception
                         Msg.Text = "Error NormalizeENDataFields2_2"
@@ -255,7 +255,7 @@ Partial Public Class CiteManager
                     Try
                         Dim b As Byte() = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
                         Dim fStr As String = System.Text.Encoding.Default.GetString(b)
-                        fStr = Regex.Replace(fStr, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf MatchEvaluator2))
+                        fStr = Regex.Replace(fStr, "([\xc2-\xc3].)", New MatchEvaluator(AddressOf Utf8PairEvaluator))
                         fld.Code.Text = " ADDIN EN.CITE " & fStr
                     Catch ex As Exception
                         Msg.Text = "Error NormalizeENDataFields2_3"

@@ -362,7 +362,7 @@ Partial Public Class CiteManager
 
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerFilterCLB.Tick
+    Private Sub TimerFilterCLB_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerFilterCLB.Tick
         tbCLBSearch_TextChanged()
         ' The timer is disabled so the filter runs once per burst of typing.
         TimerFilterCLB.Enabled = False

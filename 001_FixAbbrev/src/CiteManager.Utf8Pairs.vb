@@ -9,7 +9,7 @@ Partial Public Class CiteManager
     ''' Maps one matched pair to the single character it was meant to be. The signature fits the
     ''' Regex MatchEvaluator delegate, and used that way its return value replaces each match.
     ''' </summary>
-    Private Function MatchEvaluator2(ByVal m As Match) As String
+    Private Function Utf8PairEvaluator(ByVal m As Match) As String
         Try
             ' Chr with a value from 128 to 255 converts through the system ANSI code page. Both
             ' the pairs and the results here therefore depend on that code page, and the table

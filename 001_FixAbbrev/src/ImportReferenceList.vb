@@ -443,9 +443,9 @@ Public Class ImportReferenceList
     Public Sub HTML2Txt(ByRef sText As String)
         ' The whole match is compared. So &gt; and &lt; convert only with the semicolon, and
         ' &ndash, &mdash and &quot only without it. Anything else is returned as matched.
-        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf MatchEvaluator)
+        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf HtmlEntityEvaluator)
     End Sub
-    Private Function MatchEvaluator(ByVal m As System.Text.RegularExpressions.Match) As String
+    Private Function HtmlEntityEvaluator(ByVal m As System.Text.RegularExpressions.Match) As String
         Dim mValue As String = m.Groups(0).Value
         If mValue = "&gt;" Then
             Return ">"

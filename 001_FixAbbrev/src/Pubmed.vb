@@ -81,7 +81,7 @@ Public Class Pubmed
         tsbPubmed.Left = Me.Width - 120
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDocument.Click
+    Private Sub tsbDocument_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDocument.Click
         'paste to word from clipboard
         Dim oApp As Word.Application
         Dim oDoc As Word.Document
@@ -594,10 +594,10 @@ Public Class Pubmed
     Public Sub HTML2Txt(ByRef sText As String)
         'convert html chars to txt
         'global function
-        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf MatchEvaluator)
+        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf HtmlEntityEvaluator)
 
     End Sub
-    Private Function MatchEvaluator(ByVal m As Match) As String
+    Private Function HtmlEntityEvaluator(ByVal m As Match) As String
         'function for HTML2txt
         Dim sTemp As String
         sTemp = m.Groups(0).Value

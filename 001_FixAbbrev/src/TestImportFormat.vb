@@ -73,12 +73,12 @@ Public Class TestImportFormat
         Return sFound
     End Function
     Public Sub HTML2Txt(ByRef sText As String)
-        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf MatchEvaluator)
+        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf HtmlEntityEvaluator)
     End Sub
     ''' <summary>
     ''' Only the listed entities are replaced. Any other match is returned unchanged.
     ''' </summary>
-    Private Function MatchEvaluator(ByVal m As Match) As String
+    Private Function HtmlEntityEvaluator(ByVal m As Match) As String
         Select Case m.Groups(0).Value
             Case "&gt;"
                 Return ">"
@@ -340,7 +340,7 @@ Public Class TestImportFormat
                     ' Convert bytes to String.
                     bytes = System.Text.Encoding.Unicode.GetBytes(fld.Data)
                     ANSIstring = System.Text.Encoding.Default.GetString(bytes)
-                    ANSIstring = Regex.Replace(ANSIstring, "([\xc2-\xc3].)", AddressOf MatchEvaluator2)
+                    ANSIstring = Regex.Replace(ANSIstring, "([\xc2-\xc3].)", AddressOf Utf8PairEvaluator)
 
                     fld.Code.Text = " ADDIN EN.CITE " & ANSIstring
                 Else
@@ -351,7 +351,7 @@ Public Class TestImportFormat
                         bytes = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
                         ANSIstring = System.Text.Encoding.Default.GetString(bytes)
 
-                        ANSIstring = Regex.Replace(ANSIstring, "([\xc2-\xc3].)", AddressOf MatchEvaluator2)
+                        ANSIstring = Regex.Replace(ANSIstring, "([\xc2-\xc3].)", AddressOf Utf8PairEvaluator)
 
                         fld.Code.Text = " ADDIN EN.CITE " & ANSIstring
                     End If
@@ -370,7 +370,7 @@ Public Class TestImportFormat
     ''' plus 64 (195, 128 gives 192), and a lead of 194 gives the second character itself. Pairs not
     ''' listed come back unchanged.
     ''' </summary>
-    Private Function MatchEvaluator2(ByVal m As Match) As String
+    Private Function Utf8PairEvaluator(ByVal m As Match) As String
         Select Case m.Groups(0).Value
             Case Chr(195) & Chr(128) '@ A-grave
                 Return Chr(192)
