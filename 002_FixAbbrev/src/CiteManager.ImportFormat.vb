@@ -413,7 +413,7 @@ Partial Public Class CiteManager
         _bTrackRev = oDoc.TrackRevisions
         oDoc.TrackRevisions = False
         Try
-            Dim Xorgin As Byte()
+            Dim bytes As Byte()
             For Each fld As Word.Field In oDoc.Fields
                 If Not IsNothing(fld.Code.Text) Then
                     Dim sText As String = fld.Code.Text
@@ -423,20 +423,20 @@ Partial Public Class CiteManager
                         ' The dots in the pattern match any character. A matching data field is
                         ' replaced by a plain EN.CITE field carrying the decoded data.
                         If Regex.IsMatch(sText, "ADDIN EN.CITE.DATA") And fld.Data <> "" Then
-                            Xorgin = System.Text.Encoding.Unicode.GetBytes(fld.Data)
-                            Dim stxt As String = System.Text.Encoding.Default.GetString(Xorgin)
+                            bytes = System.Text.Encoding.Unicode.GetBytes(fld.Data)
+                            Dim stxt As String = System.Text.Encoding.Default.GetString(bytes)
                             ' Characters \xC2 and \xC3 are the lead bytes of two-byte UTF-8
                             ' sequences for U+0080 to U+00FF. Each such lead with the character
-                            ' after it is handed to MatchEvaluator2.
-                            stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf MatchEvaluator2)
+                            ' after it is handed to Utf8PairEvaluator.
+                            stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf Utf8PairEvaluator)
                             fld.Code.Text = " ADDIN EN.CITE " & stxt
                         Else
                             ' Word collections are 1-based, so Fields(1) is the first nested
                             ' field.
                             If Regex.IsMatch(sText, "ADDIN EN.CITE") And fld.Code.Fields.Count > 0 Then 'EN output from CWYW5
-                                Xorgin = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
-                                Dim stxt As String = System.Text.Encoding.Default.GetString(Xorgin)
-                                stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf MatchEvaluator2)
+                                bytes = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
+                                Dim stxt As String = System.Text.Encoding.Default.GetString(bytes)
+                                stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf Utf8PairEvaluator)
                                 fld.Code.Text = " ADDIN EN.CITE " & stxt
                             End If
                         End If
@@ -454,16 +454,16 @@ Partial Public Class CiteManager
     End Sub
     Public Sub NormalizeENDataFields2(ByVal fld As Word.Field)
         Try
-            Dim Xorgin As Byte()
+            Dim bytes As Byte()
             Dim sText As String = fld.Code.Text
             Try
                 If fld.Data = "" Then
                 End If
                 If Regex.IsMatch(sText, "ADDIN EN.CITE.DATA") And fld.Data <> "" Then
                     Try
-                        Xorgin = System.Text.Encoding.Unicode.GetBytes(fld.Data)
-                        Dim stxt As String = System.Text.Encoding.Default.GetString(Xorgin)
-                        stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf MatchEvaluator2)
+                        bytes = System.Text.Encoding.Unicode.GetBytes(fld.Data)
+                        Dim stxt As String = System.Text.Encoding.Default.GetString(bytes)
+                        stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf Utf8PairEvaluator)
                         fld.Code.Text = " ADDIN EN.CITE " & stxt
                     Catch ex As Exception
                         Msg.Text = "Error NormalizeENDataFields2_2"
@@ -471,9 +471,9 @@ Partial Public Class CiteManager
                 Else
                     If Regex.IsMatch(sText, "ADDIN EN.CITE") And fld.Code.Fields.Count > 0 Then 'EN output from CWYW5
                         Try
-                            Xorgin = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
-                            Dim stxt As String = System.Text.Encoding.Default.GetString(Xorgin)
-                            stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf MatchEvaluator2)
+                            bytes = System.Text.Encoding.Unicode.GetBytes(fld.Code.Fields(1).Data)
+                            Dim stxt As String = System.Text.Encoding.Default.GetString(bytes)
+                            stxt = Regex.Replace(stxt, "([\xc2-\xc3].)", AddressOf Utf8PairEvaluator)
                             fld.Code.Text = " ADDIN EN.CITE " & stxt
                         Catch ex As Exception
                             Msg.Text = "Error NormalizeENDataFields2_3"

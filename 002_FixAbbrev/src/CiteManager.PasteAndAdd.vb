@@ -178,7 +178,7 @@ Partial Public Class CiteManager
 
     Public Sub HTML2Txt(ByRef sText As String)
         Try
-            sText = Regex.Replace(sText, "(&\w+;?)", AddressOf MatchEvaluator)
+            sText = Regex.Replace(sText, "(&\w+;?)", AddressOf HtmlEntityEvaluator)
         Catch ex As Exception
             MyLog("Error...HTML2Txt")
         End Try
@@ -188,7 +188,7 @@ Partial Public Class CiteManager
     ''' Only the exact forms listed are replaced. Any other entity is returned as matched, leaving
     ''' the text unchanged.
     ''' </summary>
-    Private Function MatchEvaluator(ByVal m As Match) As String
+    Private Function HtmlEntityEvaluator(ByVal m As Match) As String
         Try
             Dim s As String = m.Groups(0).Value
             If s = "&gt;" Then Return ">"

@@ -311,7 +311,7 @@ Partial Public Class CiteManager
         TimerFilterCLB.Enabled = False
     End Sub
 
-    Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles TimerFilterCLB.Tick
+    Private Sub TimerFilterCLB_Tick(sender As System.Object, e As System.EventArgs) Handles TimerFilterCLB.Tick
         tbCLBSearch_TextChanged()
         TimerFilterCLB.Enabled = False
     End Sub

@@ -17,7 +17,7 @@ Partial Public Class CiteManager
     ''' match. Each match is expected to be one two-character pair. A longer match is compared
     ''' whole, finds no pair, and is returned unchanged.
     ''' </summary>
-    Private Function MatchEvaluator2(ByVal m As Match) As String
+    Private Function Utf8PairEvaluator(ByVal m As Match) As String
         Try
             ' Group 0 is the whole match, so the pattern needs no capture groups.
             Dim test As String = m.Groups(0).Value

@@ -460,13 +460,13 @@ Public Class ImportReferenceList
     End Function
 
     ''' <summary>
-    ''' Decodes only the entities listed in MatchEvaluator; others pass through unchanged.
+    ''' Decodes only the entities listed in HtmlEntityEvaluator; others pass through unchanged.
     ''' </summary>
     Sub HTML2Txt(ByRef sText As String)
-        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf MatchEvaluator)
+        sText = Regex.Replace(sText, "(&\w+;?)", AddressOf HtmlEntityEvaluator)
     End Sub
 
-    Private Function MatchEvaluator(ByVal m As Match) As String
+    Private Function HtmlEntityEvaluator(ByVal m As Match) As String
         Select Case m.Groups(0).Value
             Case "&gt;"
                 Return ">"

@@ -73,7 +73,7 @@ Public Class Pubmed
         tsbPubmed.Left = Me.Width - 120
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDocument.Click
+    Private Sub tsbDocument_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbDocument.Click
         Dim myApp As Word.Application = Globals.ThisAddIn.Application
         Dim myDoc As Word.Document = myApp.ActiveDocument
         If IsNothing(myDoc) Then Exit Sub
@@ -487,9 +487,9 @@ Public Class Pubmed
     Public Sub HTML2Txt(ByRef sText As String)
         ' Matches entities with or without a trailing semicolon. Any entity not listed below is
         ' left unchanged.
-        sText = Regex.Replace(sText, "(&\w+;?)", New MatchEvaluator(AddressOf MatchEvaluator))
+        sText = Regex.Replace(sText, "(&\w+;?)", New MatchEvaluator(AddressOf HtmlEntityEvaluator))
     End Sub
-    Private Function MatchEvaluator(ByVal m As System.Text.RegularExpressions.Match) As String
+    Private Function HtmlEntityEvaluator(ByVal m As System.Text.RegularExpressions.Match) As String
         Select Case m.Groups(0).Value
             Case "&gt;"
                 Return ">"
