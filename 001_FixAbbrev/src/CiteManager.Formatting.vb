@@ -136,16 +136,10 @@ Partial Public Class CiteManager
         Try
             Dim sDBref As String
             sDBref = sDB(n)
-            Dim sRef As String = ""
             Dim sAu As String = ""
-            Dim sOutFinal As String = ""
             Dim AuArray() As String
-            Dim sAu2 As String = ""
             Dim sAuList As String = ""
             Dim sYR As String = ""
-            Dim sPG As String = ""
-            Dim sReplace As String = ""
-            Dim bModfied As Boolean = False
             sYR = Regex.Match(sDBref, "<YR>(.*)</YR>").Groups.Item(1).Value
             sAuList = Regex.Match(sDBref, "<AUS>(.*)</AUS>").Groups.Item(1).Value
             sAuList = Regex.Replace(sAuList, "<AU>", "")
@@ -196,7 +190,6 @@ Partial Public Class CiteManager
             Dim sJN As String = ""
             Dim sAU As String = ""
             Dim sTextType As String = ""
-            Dim bModfied As Boolean = False
             sAU1 = Regex.Match(s, "<AU1>(.*)</AU1>").Groups.Item(1).Value
             sYr = Regex.Match(s, "<YR>(.*)</YR>").Groups.Item(1).Value
             ' A trailing letter that tells same-year works apart is removed: 2004a becomes 2004.
@@ -396,7 +389,6 @@ Partial Public Class CiteManager
             Dim sPG As String = ""
             Dim sJN As String = ""
             Dim sAuthors As String = ""
-            Dim bModfied As Boolean = False
             ' The match is greedy, so the library name is everything between "ADDIN " and the last
             ' ".CITE". FS and EN codes share one tag set; REFMGR uses its own.
             sLib = Regex.Match(sText, "ADDIN (.*)\.CITE").Groups.Item(1).Value

@@ -493,7 +493,6 @@ Partial Public Class CiteManager
         Try
             Dim chkfield As Boolean
             Dim y() As String
-            Dim z As String = vbCrLf
             Dim xfield As Word.Field
             Dim sCite, sNewFSCite, sCurCite As String
             Dim sCiteAU1, sCiteYR, sCiteTI As String

@@ -24,7 +24,6 @@ Partial Public Class CiteManager
             Dim sPE1 As String = ""
             Dim sJ1 As String = ""
             Dim sA1 As String = ""
-            Dim bIsbook As Boolean = False
 
             Dim sPageStart As String = ""
             Dim sPageEnd As String = ""
@@ -192,7 +191,6 @@ Partial Public Class CiteManager
 #Region " Direct to Word "
     Public Sub NormalizeENDataFields(ByVal _bTrackRev As Boolean)
         Dim doc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument
-        Dim WordApp As Word.Application = Globals.ThisAddIn.Application
 
         ' The current tracking state replaces the passed value and is restored in Finally, so the
         ' rewrites are never recorded as revisions, even on error.

@@ -593,7 +593,6 @@ Public Class CustomListBox
     End If
 
     Dim rect11 As Rectangle
-    Dim m As Integer = e.Bounds.Top
     rect11 = e.Bounds
     Select Case nFont
       Case 1

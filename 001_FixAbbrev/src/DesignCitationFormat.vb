@@ -137,7 +137,6 @@ Public Class DesignCitationFormat
             Dim sPages As String = ""
             Dim sJournal As String = ""
             Dim sAuthorsSeparated As String = ""
-            Dim bSkip As Boolean = False
 
             Dim sPubStatus As String = ""
 

@@ -372,7 +372,6 @@ Public Class ImportReferenceList
 
             Dim sAUTemp As String = ""
             Dim sAU1Temp As String = ""
-            Dim sAU As String = ""
             Dim sAuts As String
             Dim i, n As Integer
 

@@ -323,7 +323,7 @@ Public Class Pubmed
             If sAU1 = "" Then sAU1 = "NoAuthors"
             If Regex.IsMatch(sAU1, " ") Then sAU1 = Regex.Match(sAU1, "(.*?),? ").Groups(1).Value
 
-            Dim sFirst As String = "", sLast As String = "", sT As String = ""
+            Dim sFirst As String = "", sLast As String = ""
 
             'first author index is 0 if the array uses it
             Dim nStart As Integer = 1
@@ -578,7 +578,6 @@ Public Class Pubmed
         oDoc = oApp.ActiveDocument
 
         Dim sTextSelected As String = ""
-        Dim sTemp As String = ""
 
         ' The selection reaches the search box through the clipboard, which replaces its contents.
         oApp.Selection.Copy()

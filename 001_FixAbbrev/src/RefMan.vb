@@ -67,7 +67,6 @@ Public Class RefMan
     End Sub
 
     Public Sub UpdateRefMan(ByRef sRef As String)
-        Dim bManualCitation As Boolean = False
         Dim sAU1 As String
         Dim sAUs As String
         Dim sYR As String
@@ -189,7 +188,6 @@ Public Class RefMan
         Dim oDoc As Word.Document
         Dim oField As Word.Field
         Dim sText As String = ""
-        Dim sCr As String = vbCrLf
         Dim bMatch As Boolean
 
         oWord = Globals.ThisAddIn.Application

@@ -241,7 +241,6 @@ Public Class TestImportFormat
                     lbResults.Items.Add(sStuff1)
                     Dim sAuthors1() As String = Regex.Split(sStuff1, "<" & sRegAuthorTag & ">", iOptionsAuthorTag)
                     Dim i As Integer
-                    Dim sNew As String = ""
                     Dim sInitials As String = ""
                     Dim sName As String = ""
                     Dim nStart As Integer = 1
@@ -329,10 +328,6 @@ Public Class TestImportFormat
             Dim ANSIstring As String
             Dim sActField As String
             sActField = fld.Code.Text
-
-            If fld.Data = "" Then
-            End If
-
             If fld.Data <> "" Then
                 If Regex.IsMatch(sActField, "ADDIN EN.CITE.DATA") Then
                     ' This field's nested fields are taken off the total shown.
