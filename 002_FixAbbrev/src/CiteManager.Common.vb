@@ -82,7 +82,6 @@ Partial Public Class CiteManager
         'utility function to update document's field codes and citation format, and the rtb list box
         Dim k As Integer
         Dim doc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument
-        Dim app As Word.Application = Globals.ThisAddIn.Application
         'Save the original value
         _bTrackRev = doc.TrackRevisions
         'Disable Track Revision
@@ -212,7 +211,6 @@ Partial Public Class CiteManager
                     field = doc.Fields(k)
                     If Not IsNothing(field.Code.Text) Then
 
-                        Dim sFieldText As String = ""
                         sCodeText = field.Code.Text ' strip off the FS code instructions from the field, break into separate citation codes, and get the first author, year and title (if any) from each
                         If Regex.IsMatch(sCodeText, "<MedCite") Then
                             ' Drops everything before the first "<MedCite"; the split then leaves
@@ -583,7 +581,6 @@ Partial Public Class CiteManager
 
             Dim nn As Integer
             Dim sFirstInit As String = ""
-            Dim sFirstName As String = ""
             Dim sLastName As String = ""
 
             'Make sure all authors are in the form author, A.B.

@@ -30,7 +30,7 @@ Partial Public Class CiteManager
 
 
             Dim jFld As Field
-            Dim sLine As String = "", sAU1, sYear As String, sCode As String = "", sTI As String
+            Dim sAU1, sYear As String, sCode As String = "", sTI As String
             For Each jFld In sel.Fields
                 If IsNothing(jFld.Code.Text) = False Then
                     sCode = jFld.Code.Text
@@ -102,17 +102,13 @@ Partial Public Class CiteManager
         Dim dDoc As Document = fDoc.ActiveDocument
         dDoc.TrackRevisions = False
         Try
-            Dim sLine As String = "", sRefs As String = "", sAddinNew As String = "", sAddinOld As String
-            Dim sAU1 As String = "", sYear As String = "", sTI As String = ""
-            Dim sJournal As String = "", sVolume As String = "", sIssue As String = "", sPages As String = "", sPMID As String = ""
-            Dim sDelim As String = ":", sEOL As String = vbCrLf
+            Dim sLine As String = "", sAddinOld As String
             Dim bModified As Boolean, bNumberDB_Update As Boolean
             Dim iref As Integer
             If dDoc.Fields.Count = 0 Then
                 Exit Sub
             End If
             Dim aString(50) As String
-            Dim cnt As Integer = 0
 
             bNumberDB_Update = False
             Dim jFld As Field

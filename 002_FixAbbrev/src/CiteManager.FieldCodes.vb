@@ -169,16 +169,8 @@ Partial Public Class CiteManager
         Try
             Dim sText As String = CStr(sDB.Item(n))
 
-            Dim sRef As String = ""
             Dim sYear As String = ""
-            Dim sFA As String = "" ' first author
-            Dim sAuthors As String = ""
             Dim sBaseAU As String = "" ' all authors
-            Dim sJournalKeeptag As String = ""
-            Dim sJournal As String = ""
-            Dim sIF As String = ""
-            Dim sTitle As String = ""
-            Dim bInc As Boolean = False
 
             'in text citation output
             sYear = Regex.Match(sText, ("<YR>(.*)</YR>")).Groups(1).Value

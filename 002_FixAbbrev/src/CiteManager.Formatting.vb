@@ -27,7 +27,6 @@ Partial Public Class CiteManager
             Dim sJournal As String = ""
             Dim sAuthor1 As String = ""
             Dim sStatus As String = ""
-            Dim bInForce As Boolean = False
 
             ' Greedy captures run to the last closing tag on the same line.
             sAuthor = Regex.Match(sRefBase, "<AU1>(.*)</AU1>").Groups(1).Value
@@ -287,7 +286,6 @@ Partial Public Class CiteManager
             sTitle = ""
             sPages = ""
             sVolume = ""
-            Dim bInForce As Boolean = False
 
 
             Dim sRefArray As String

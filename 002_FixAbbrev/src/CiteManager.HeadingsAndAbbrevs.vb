@@ -130,7 +130,6 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
 
                 Try
                     Dim sCite As String = ""
-                    Dim sSeparator As String = vbCrLf
                     'Get total tags in this document
                     If doc.Fields.Count = 0 Then
                         ' Exit Sub still runs the Finally block, so tracking is restored.

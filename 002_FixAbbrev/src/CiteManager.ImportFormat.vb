@@ -76,7 +76,6 @@ Partial Public Class CiteManager
     End Sub
     Sub ImportFormat(ByVal _bTrackRev As Boolean, Optional ByVal bAll As Boolean = True)
         Dim oDoc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument
-        Dim oWordApp As Word.Application = Globals.ThisAddIn.Application
         ' The argument is overwritten, so the document's own setting is what gets restored.
         ' Tracking is off so that rewriting field codes is not recorded as revisions.
         _bTrackRev = oDoc.TrackRevisions
@@ -409,7 +408,6 @@ Partial Public Class CiteManager
     End Function
     Public Sub NormalizeENDataFields(ByVal _bTrackRev As Boolean)
         Dim oDoc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument
-        Dim oWordApp As Word.Application = Globals.ThisAddIn.Application
         _bTrackRev = oDoc.TrackRevisions
         oDoc.TrackRevisions = False
         Try
@@ -457,8 +455,6 @@ Partial Public Class CiteManager
             Dim bytes As Byte()
             Dim sText As String = fld.Code.Text
             Try
-                If fld.Data = "" Then
-                End If
                 If Regex.IsMatch(sText, "ADDIN EN.CITE.DATA") And fld.Data <> "" Then
                     Try
                         bytes = System.Text.Encoding.Unicode.GetBytes(fld.Data)

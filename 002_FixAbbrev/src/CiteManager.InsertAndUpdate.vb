@@ -507,7 +507,6 @@ getout:
 
     Public Sub HighlightInDoc(ByVal _bTrackRev As Boolean)
         Dim myDoc As Microsoft.Office.Interop.Word.Document = Globals.ThisAddIn.Application.ActiveDocument
-        Dim myApp As Microsoft.Office.Interop.Word.Application = Globals.ThisAddIn.Application
         Dim myField As Microsoft.Office.Interop.Word.Field
         Dim nID As Integer
         Dim sMedCite As String

@@ -25,7 +25,6 @@ Partial Public Class CiteManager
             SearchMainText = "AL_get.{0,100}?span> (\d+)"
             SearchAbstract = ""
             Abstract = "p class=""abstract"">(.*?)</p>"
-            Dim bConnected As Boolean = False
 
             Dim searchstring2 As String = PMID & "[PMID]"
             Dim url As String = "http://www.ncbi.nlm.nih.gov/pubmed?term=" & searchstring2 & "&report=medline&format=text&dispmax=1&email=" & Globals.ThisAddIn.UniqueID

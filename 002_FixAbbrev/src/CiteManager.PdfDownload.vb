@@ -90,7 +90,6 @@ Partial Public Class CiteManager
 
                     sRefNumberOnlyForPDF = Regex.Replace(sRefNumberOnlyForPDF, " *", "")
 
-                    Dim sRefNumberOnlyForPDF_Display As String = Regex.Match(sCLBText, "(\d+|<.*>)-(<|\[)").Groups(1).Value()
                     ' Drops a leading number or <...> tag joined by "-" to the bracket or tag,
                     ' e.g. "12-[Smith2003]" becomes "[Smith2003]".
                     sCLBText = Regex.Replace(sCLBText, "(\d+|<.*>)-(<|\[)", "$2")
@@ -416,7 +415,6 @@ Partial Public Class CiteManager
             ' Greedy match spans from the first <PMID> to the last </PMID> in the entry.
             sPMID = Regex.Match(sCite, "<PMID>(.*)</PMID>").Groups(1).Value()
             ZZZ = ""
-            Dim sReturn As String = vbCrLf
 
             ' Exit Sub here still runs Finally, so revision tracking is restored on this path too.
             If doc.Fields.Count = 0 Then Exit Sub
@@ -483,7 +481,6 @@ Partial Public Class CiteManager
             sCite = CStr(sDB(nIndex))
             sPMID = Regex.Match(sCite, "<PMID>(.*)</PMID>").Groups(1).Value()
             ZZZ = ""
-            Dim sReturn As String = vbCrLf
 
             If doc.Fields.Count = 0 Then Exit Sub
             For Each sField In doc.Fields

@@ -143,7 +143,6 @@ Partial Public Class CiteManager
     Public Sub RunAllFixes(ByVal _bTrackRev As Boolean)
         'fixes that work on doc fields
         Dim oDoc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument
-        Dim oApp As Word.Application = Globals.ThisAddIn.Application
         ' Revision tracking is read from the document, switched off while fields are rewritten,
         ' and restored in Finally even when an edit throws.
         _bTrackRev = oDoc.TrackRevisions
@@ -193,7 +192,6 @@ Partial Public Class CiteManager
 
     Public Sub FixCommentsInTitle(ByVal _bTrackRev As Boolean)
         Dim oDoc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument
-        Dim oApp As Word.Application = Globals.ThisAddIn.Application
         _bTrackRev = oDoc.TrackRevisions
         oDoc.TrackRevisions = False
         Try

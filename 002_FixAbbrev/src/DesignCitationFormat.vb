@@ -155,7 +155,6 @@ Public Class DesignCitationFormat
             Dim sPages As String = ""
             Dim sVolume As String = ""
             Dim sPST As String = ""
-            Dim bEtAl As Boolean = False
 
             sFirstAuthor = Regex.Match(sRef, "<AU1>(.*)</AU1>").Groups(1).Value
             sYear = Regex.Match(sRef, "<YR>(.*)</YR>").Groups(1).Value

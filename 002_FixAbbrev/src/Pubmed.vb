@@ -276,7 +276,6 @@ Public Class Pubmed
             ' becomes "Doe".
             If Regex.IsMatch(sAU1, " ") Then sAU1 = Regex.Match(sAU1, "(.*?),? ").Groups(1).Value
 
-            Dim sLastName As String = ""
             Dim sFirstName As String = ""
             Dim sAU As String = ""
             Dim nStart As Integer = 1
@@ -472,8 +471,6 @@ Public Class Pubmed
         Dim myDoc As Word.Document = myApp.ActiveDocument
         Dim sText As String = ""
 
-        Dim sRaw As String = ""
-        Dim sFont As String = ""
 
         ' The selection is read through the clipboard, so this replaces its contents.
         myApp.Selection.Copy()
