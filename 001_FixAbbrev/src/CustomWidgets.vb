@@ -363,7 +363,7 @@ Public Class CustomCheckedListBox
         g.FillRectangle(linearGradientBrush2, rect11)
       Finally
         If Not (linearGradientBrush2 Is Nothing) Then
-          CType(linearGradientBrush2, IDisposable).Dispose()
+          linearGradientBrush2.Dispose()
         End If
       End Try
     Else
@@ -379,7 +379,7 @@ Public Class CustomCheckedListBox
         g.FillRectangle(linearGradientBrush, rect11)
       Finally
         If Not (linearGradientBrush Is Nothing) Then
-          CType(linearGradientBrush, IDisposable).Dispose()
+          linearGradientBrush.Dispose()
         End If
       End Try
     End If
@@ -395,7 +395,7 @@ Public Class CustomCheckedListBox
 
       Finally
         If Not (pen1 Is Nothing) Then
-          CType(pen1, IDisposable).Dispose()
+          pen1.Dispose()
         End If
       End Try
 
@@ -603,7 +603,7 @@ Public Class CustomListBox
         Finally
 
           If Not (solidBrush3 Is Nothing) Then
-            CType(solidBrush3, IDisposable).Dispose()
+            solidBrush3.Dispose()
           End If
 
         End Try
@@ -616,7 +616,7 @@ Public Class CustomListBox
 
 
           If Not (solidBrush1 Is Nothing) Then
-            CType(solidBrush1, IDisposable).Dispose()
+            solidBrush1.Dispose()
           End If
         End Try
 
@@ -627,7 +627,7 @@ Public Class CustomListBox
           e.Graphics.FillRectangle(solidBrush2, rect11)
         Finally
           If Not (solidBrush2 Is Nothing) Then
-            CType(solidBrush2, IDisposable).Dispose()
+            solidBrush2.Dispose()
           End If
         End Try
 
@@ -645,7 +645,7 @@ Public Class CustomListBox
 
       Finally
         If Not (solidBrush4 Is Nothing) Then
-          CType(solidBrush4, IDisposable).Dispose()
+          solidBrush4.Dispose()
         End If
       End Try
 
@@ -669,7 +669,7 @@ Public Class CustomListBox
       End Select
     Finally
       If Not (solidBrush5 Is Nothing) Then
-        CType(solidBrush5, IDisposable).Dispose()
+        solidBrush5.Dispose()
       End If
     End Try
   End Sub
