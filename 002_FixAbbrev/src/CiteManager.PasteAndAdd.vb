@@ -7,8 +7,8 @@ Partial Public Class CiteManager
     Public Sub PastePubmedLink(ByVal PMID As String, Optional ByVal nIndex As Integer = -1)
         Try
             Dim d As Word.Document
-            Dim xlaWord As Word.Application = Globals.ThisAddIn.Application
-            d = CType(xlaWord.ActiveDocument, Word.Document)
+            Dim wordApp As Word.Application = Globals.ThisAddIn.Application
+            d = wordApp.ActiveDocument
             If IsNothing(d) Then Exit Sub
 
             Dim SearchString As String
@@ -273,8 +273,8 @@ Partial Public Class CiteManager
         End If
         ' Fixes run before the document and list are updated. Both take the active document's
         ' TrackRevisions setting.
-        RunAllFixes(CType(CType(Globals.ThisAddIn.Application, Word.Application).ActiveDocument, Word.Document).TrackRevisions)
-        UpdateDocAndList(CType(CType(Globals.ThisAddIn.Application, Word.Application).ActiveDocument, Word.Document).TrackRevisions)
+        RunAllFixes(Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
+        UpdateDocAndList(Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
     End Sub
 
 End Class

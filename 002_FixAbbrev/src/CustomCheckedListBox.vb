@@ -363,19 +363,19 @@ Public Class CustomCheckedListBox
                             b = New SolidBrush(Color.White)
                             Select Case bHighlight
                                 Case 1
-                                    b.Color = CType(Color.LightBlue, System.Drawing.Color)
+                                    b.Color = Color.LightBlue
                                 Case 2
-                                    b.Color = CType(Color.Blue, System.Drawing.Color)
+                                    b.Color = Color.Blue
                                 Case 3
-                                    b.Color = CType(Color.White, System.Drawing.Color)
+                                    b.Color = Color.White
                                 Case 4
-                                    b.Color = CType(Color.Orange, System.Drawing.Color)
+                                    b.Color = Color.Orange
                                 Case 5
-                                    b.Color = CType(Color.Lime, System.Drawing.Color)
+                                    b.Color = Color.Lime
                                 Case 6
-                                    b.Color = CType(Color.FromArgb(231, 133, 133), System.Drawing.Color)
+                                    b.Color = Color.FromArgb(231, 133, 133)
                                 Case 7
-                                    b.Color = CType(Color.FromArgb(&H96, &H96, &H96), System.Drawing.Color)
+                                    b.Color = Color.FromArgb(&H96, &H96, &H96)
                             End Select
                             .Graphics.FillRectangle(b, e.Bounds)
                         Else
