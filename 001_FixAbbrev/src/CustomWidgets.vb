@@ -278,14 +278,14 @@ Public Class CustomCheckedListBox
     Dim nHighlight As Byte
     Dim nPDF, nPMID As Byte
     Dim nNotHeading As Byte
-    Dim rect11 As Rectangle = e.Bounds
+    Dim rect As Rectangle = e.Bounds
     Dim bMultilineMode As Boolean
     Dim xPDF, xPMID As Integer
     Dim sFormat As StringFormat
     Dim sFilename As String
     Dim toShade As Boolean
     ' Zero-height rows are the hidden entries under a collapsed heading.
-    If rect11.Height = 0 Then
+    If rect.Height = 0 Then
       Return
     End If
     xPDF = 0
@@ -301,7 +301,7 @@ Public Class CustomCheckedListBox
 
 
     g = e.Graphics
-    Dim m As Integer = e.Bounds.Top
+    Dim nTop As Integer = e.Bounds.Top
     Dim bHeading As Boolean = False
 
 
@@ -315,71 +315,71 @@ Public Class CustomCheckedListBox
       If toShade Then
         ''Set a dark color if selected on screen
         If nHighlight = 7 Then
-          g.FillRectangle(New SolidBrush(Color.DarkGray), rect11)
+          g.FillRectangle(New SolidBrush(Color.DarkGray), rect)
         Else
-          g.FillRectangle(New SolidBrush(Color.LightGray), rect11)
+          g.FillRectangle(New SolidBrush(Color.LightGray), rect)
         End If
 
       ElseIf nHighlight Then
         ''Uses selected highlit fore color on single select
-        Dim solidBrush1 As New SolidBrush(Color.White)
+        Dim highlightBrush As New SolidBrush(Color.White)
         ' Values 1 to 7 pick a colour. Any other nonzero value leaves the brush white.
         Select Case nHighlight
           Case 1
-            solidBrush1.Color = Color.LightBlue
+            highlightBrush.Color = Color.LightBlue
           Case 2
-            solidBrush1.Color = Color.Blue
+            highlightBrush.Color = Color.Blue
           Case 3
-            solidBrush1.Color = Color.White
+            highlightBrush.Color = Color.White
           Case 4
-            solidBrush1.Color = Color.Orange
+            highlightBrush.Color = Color.Orange
           Case 5
-            solidBrush1.Color = Color.Lime
+            highlightBrush.Color = Color.Lime
           Case 6
-            solidBrush1.Color = Color.FromArgb(255, 231, 133, 133)
+            highlightBrush.Color = Color.FromArgb(255, 231, 133, 133)
           Case 7
-            solidBrush1.Color = Color.FromArgb(255, 150, 150, 150)
+            highlightBrush.Color = Color.FromArgb(255, 150, 150, 150)
         End Select
-        g.FillRectangle(solidBrush1, rect11)
+        g.FillRectangle(highlightBrush, rect)
 
       ElseIf (e.Index Mod 2) Then
         ''checks every other line to shad it slightly
-        g.FillRectangle(New SolidBrush(Color.FromArgb(255, 243, 243, 243)), rect11)
+        g.FillRectangle(New SolidBrush(Color.FromArgb(255, 243, 243, 243)), rect)
 
       Else
         ''Else just sets the background color
-        g.FillRectangle(New SolidBrush(Me.BackColor), rect11)
+        g.FillRectangle(New SolidBrush(Me.BackColor), rect)
 
       End If
 
 
     ElseIf (Me.GetProperty(e.Index, pHeadingCollapse) > 0) Then
-      Dim linearGradientBrush2 As LinearGradientBrush
+      Dim collapsedBrush As LinearGradientBrush
       bHeading = True
-      linearGradientBrush2 = New  _
-      LinearGradientBrush(rect11, Color.LightGray, Color.White, LinearGradientMode.Vertical)
+      collapsedBrush = New  _
+      LinearGradientBrush(rect, Color.LightGray, Color.White, LinearGradientMode.Vertical)
       Try
-        linearGradientBrush2.SetSigmaBellShape(0.5!, 0.75!)
-        g.FillRectangle(linearGradientBrush2, rect11)
+        collapsedBrush.SetSigmaBellShape(0.5!, 0.75!)
+        g.FillRectangle(collapsedBrush, rect)
       Finally
-        If Not (linearGradientBrush2 Is Nothing) Then
-          linearGradientBrush2.Dispose()
+        If Not (collapsedBrush Is Nothing) Then
+          collapsedBrush.Dispose()
         End If
       End Try
     Else
 
-      Dim linearGradientBrush As LinearGradientBrush
+      Dim headingBrush As LinearGradientBrush
 
 
-      linearGradientBrush = New  _
-      LinearGradientBrush(rect11, Color.LightBlue, Color.FromArgb(255, 0, 0, 153), LinearGradientMode.Vertical)
+      headingBrush = New  _
+      LinearGradientBrush(rect, Color.LightBlue, Color.FromArgb(255, 0, 0, 153), LinearGradientMode.Vertical)
 
       Try
-        linearGradientBrush.SetSigmaBellShape(0.85!, 1.0!)
-        g.FillRectangle(linearGradientBrush, rect11)
+        headingBrush.SetSigmaBellShape(0.85!, 1.0!)
+        g.FillRectangle(headingBrush, rect)
       Finally
-        If Not (linearGradientBrush Is Nothing) Then
-          linearGradientBrush.Dispose()
+        If Not (headingBrush Is Nothing) Then
+          headingBrush.Dispose()
         End If
       End Try
     End If
@@ -387,15 +387,15 @@ Public Class CustomCheckedListBox
     If Me._Lines > 1 Then
 
       ''Draws a dotted boundary around a multiline entry, aesthetic enhancement
-      Dim pen1 As Pen
-      pen1 = New Pen(Color.DarkBlue)
+      Dim dotPen As Pen
+      dotPen = New Pen(Color.DarkBlue)
       Try
-        pen1.DashStyle = DashStyle.Dot
-        g.DrawRectangle(pen1, rect11)
+        dotPen.DashStyle = DashStyle.Dot
+        g.DrawRectangle(dotPen, rect)
 
       Finally
-        If Not (pen1 Is Nothing) Then
-          pen1.Dispose()
+        If Not (dotPen Is Nothing) Then
+          dotPen.Dispose()
         End If
       End Try
 
@@ -415,69 +415,68 @@ Public Class CustomCheckedListBox
       ' Multiline rows reserve one 12-pixel column and stack both icons in it. PMIDIcon goes
       ' near the top and PDFIcon one font height lower, both at xPDF.
       If (nPDF Or nPMID) Then
-        rect11.Width = rect11.Width - 12
-        xPDF = rect11.X + rect11.Width + 1
+        rect.Width = rect.Width - 12
+        xPDF = rect.X + rect.Width + 1
       End If
     Else
       ' Single-line rows put the icons side by side, with PDF taken first so it sits rightmost.
       ' For a row at X 0 that is 200 wide, PDF is drawn at 189 and PMID at 180, leaving 179 for
       ' text.
       If nPDF Then
-        rect11.Width = rect11.Width - 12
-        xPDF = rect11.X + rect11.Width + 1
+        rect.Width = rect.Width - 12
+        xPDF = rect.X + rect.Width + 1
       End If
       If nPMID Then
-        rect11.Width = rect11.Width - 9
-        xPMID = rect11.X + rect11.Width + 1
+        rect.Width = rect.Width - 9
+        xPMID = rect.X + rect.Width + 1
       End If
     End If
 
     sFormat = New StringFormat
     sFormat.LineAlignment = StringAlignment.Near
-    rect11.Height = e.Bounds.Height
+    rect.Height = e.Bounds.Height
     If bMultilineMode Then
       If nPDF Then
         If Not IsNothing(PDFIcon) Then
-          g.DrawIcon(PDFIcon, xPDF, m + MyBase.FontHeight)
+          g.DrawIcon(PDFIcon, xPDF, nTop + MyBase.FontHeight)
         End If
       End If
       If nPMID Then
         If Not IsNothing(PMIDIcon) Then
-          g.DrawIcon(PMIDIcon, xPDF, m + 4)
+          g.DrawIcon(PMIDIcon, xPDF, nTop + 4)
         End If
       End If
     Else
       If nPDF Then
         If Not IsNothing(PDFIcon) Then
-          g.DrawIcon(PDFIcon, xPDF, m + 2)
+          g.DrawIcon(PDFIcon, xPDF, nTop + 2)
         End If
       End If
       If nPMID Then
         If Not IsNothing(PMIDIcon) Then
-          g.DrawIcon(PMIDIcon, xPMID, m + 2)
+          g.DrawIcon(PMIDIcon, xPMID, nTop + 2)
         End If
       End If
     End If
 
     If nNotHeading Then
-      Dim solidBrush5 As New SolidBrush((Me.ForeColor))
-      rect11.Inflate(0, 0)
-      g.DrawString(sFilename, Me.Font, solidBrush5, rect11, sFormat)
+      Dim textBrush As New SolidBrush(Me.ForeColor)
+      g.DrawString(sFilename, Me.Font, textBrush, rect, sFormat)
 
     Else
       sFormat.LineAlignment = StringAlignment.Center
 
       If bHeading Then
-        Dim solidBrush3 As New SolidBrush(Color.SlateGray)
+        Dim collapsedTextBrush As New SolidBrush(Color.SlateGray)
 
         ' HeadingFont must be set before a heading row is drawn, because DrawString throws on a
         ' null font.
-        g.DrawString(sFilename, HeadingFont, solidBrush3, rect11, sFormat)
+        g.DrawString(sFilename, HeadingFont, collapsedTextBrush, rect, sFormat)
 
       Else
-        Dim solidBrush2 As New SolidBrush(Color.White)
+        Dim headingTextBrush As New SolidBrush(Color.White)
 
-        g.DrawString(sFilename, HeadingFont, solidBrush2, rect11, sFormat)
+        g.DrawString(sFilename, HeadingFont, headingTextBrush, rect, sFormat)
       End If
     End If
   End Sub
@@ -592,42 +591,42 @@ Public Class CustomListBox
           ".*\\(.*)", "$1")
     End If
 
-    Dim rect11 As Rectangle
-    rect11 = e.Bounds
+    Dim rect As Rectangle
+    rect = e.Bounds
     Select Case nFont
       Case 1
-        Dim solidBrush3 As New SolidBrush((Color.LightBlue))
+        Dim headingBrush As New SolidBrush(Color.LightBlue)
         Try
-          e.Graphics.FillRectangle(solidBrush3, rect11)
+          e.Graphics.FillRectangle(headingBrush, rect)
 
         Finally
 
-          If Not (solidBrush3 Is Nothing) Then
-            solidBrush3.Dispose()
+          If Not (headingBrush Is Nothing) Then
+            headingBrush.Dispose()
           End If
 
         End Try
       Case 2
-        Dim solidBrush1 As New SolidBrush((Color.LightGray))
+        Dim folderBrush As New SolidBrush(Color.LightGray)
         Try
-          e.Graphics.FillRectangle(solidBrush1, rect11)
+          e.Graphics.FillRectangle(folderBrush, rect)
 
         Finally
 
 
-          If Not (solidBrush1 Is Nothing) Then
-            solidBrush1.Dispose()
+          If Not (folderBrush Is Nothing) Then
+            folderBrush.Dispose()
           End If
         End Try
 
 
       Case Else
-        Dim solidBrush2 As New SolidBrush((Me.BackColor))
+        Dim backBrush As New SolidBrush(Me.BackColor)
         Try
-          e.Graphics.FillRectangle(solidBrush2, rect11)
+          e.Graphics.FillRectangle(backBrush, rect)
         Finally
-          If Not (solidBrush2 Is Nothing) Then
-            solidBrush2.Dispose()
+          If Not (backBrush Is Nothing) Then
+            backBrush.Dispose()
           End If
         End Try
 
@@ -638,19 +637,19 @@ Public Class CustomListBox
     ' Only plain rows show selection. Heading and folder rows look the same whether selected or
     ' not.
     If bSelected And nFont = 0 Then
-      Dim solidBrush4 As New SolidBrush(Color.LightGray)
+      Dim selectedBrush As New SolidBrush(Color.LightGray)
 
       Try
-        e.Graphics.FillRectangle(solidBrush4, rect11)
+        e.Graphics.FillRectangle(selectedBrush, rect)
 
       Finally
-        If Not (solidBrush4 Is Nothing) Then
-          solidBrush4.Dispose()
+        If Not (selectedBrush Is Nothing) Then
+          selectedBrush.Dispose()
         End If
       End Try
 
     End If
-    Dim solidBrush5 As New SolidBrush(Me.ForeColor)
+    Dim textBrush As New SolidBrush(Me.ForeColor)
     Dim sFormat As StringFormat
     Try
       sFormat = New StringFormat
@@ -658,18 +657,16 @@ Public Class CustomListBox
 
       Select Case nFont
         Case 1
-          rect11.Inflate(-3, 0)
-          e.Graphics.DrawString(sText, _HeadingFont, solidBrush5, rect11, sFormat)
+          rect.Inflate(-3, 0)
+          e.Graphics.DrawString(sText, _HeadingFont, textBrush, rect, sFormat)
         Case 2
-          rect11.Inflate(0, 0)
-          e.Graphics.DrawString(sText, _FolderFont, solidBrush5, rect11, sFormat)
+          e.Graphics.DrawString(sText, _FolderFont, textBrush, rect, sFormat)
         Case Else
-          rect11.Inflate(0, 0)
-          e.Graphics.DrawString(sText, Font, solidBrush5, rect11, sFormat)
+          e.Graphics.DrawString(sText, Font, textBrush, rect, sFormat)
       End Select
     Finally
-      If Not (solidBrush5 Is Nothing) Then
-        solidBrush5.Dispose()
+      If Not (textBrush Is Nothing) Then
+        textBrush.Dispose()
       End If
     End Try
   End Sub
