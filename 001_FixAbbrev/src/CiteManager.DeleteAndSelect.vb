@@ -10,12 +10,12 @@ Partial Public Class CiteManager
 
     Private Sub FromThisListToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FromThisListToolStripMenuItem.Click
         Try
-            clbDatabase.SetProperty(nItemRightClick, 4, 7)
+            clbDatabase.SetProperty(nItemRightClick, pHighlight, cHighlight)
             ' The loop runs from the end because each RemoveAt shifts later indexes down, so a
             ' forward loop would skip the row after every removal. The right-clicked row is marked
             ' with 7 first, so it goes along with any rows already marked.
             For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
-                If clbDatabase.GetProperty(i, 4) = 7 Then
+                If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then
                     ' bInternalChange is False only while the list row is being removed.
                     bInternalChange = False
                     clbDatabase.Items.RemoveAt(i)
@@ -32,9 +32,9 @@ Partial Public Class CiteManager
 
     Private Sub FromDocumentToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FromDocumentToolStripMenuItem.Click
         Try
-            clbDatabase.SetProperty(nItemRightClick, 4, 7)
+            clbDatabase.SetProperty(nItemRightClick, pHighlight, cHighlight)
             For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
-                If clbDatabase.GetProperty(i, 4) = 7 Then
+                If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then
                     ' This runs descending like the other delete commands, but nothing is removed
                     ' here, so each index still matches sDB.
                     DeleteRefInDocument(i, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
@@ -47,9 +47,9 @@ Partial Public Class CiteManager
 
     Private Sub FromBothToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FromBothToolStripMenuItem.Click
         Try
-            clbDatabase.SetProperty(nItemRightClick, 4, 7)
+            clbDatabase.SetProperty(nItemRightClick, pHighlight, cHighlight)
             For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
-                If clbDatabase.GetProperty(i, 4) = 7 Then
+                If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then
                     ' This must run before sDB.RemoveAt, because RemoveRefFromField reads the
                     ' reference text from sDB at this same index.
                     DeleteRefInDocument(i, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
@@ -90,11 +90,11 @@ Partial Public Class CiteManager
         Try
             Dim sel As Microsoft.Office.Interop.Word.Selection = Globals.ThisAddIn.Application.Selection
             If sel.Fields.Count = 0 Then Exit Sub
-            clbDatabase.SetProperty(nItemRightClick, 4, 7)
+            clbDatabase.SetProperty(nItemRightClick, pHighlight, cHighlight)
             ' Nothing is removed, so an ascending loop keeps indexes valid. Only fields inside the
             ' current Word selection are changed.
             For i As Integer = 0 To clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(i, 4) = 7 Then
+                If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then
                     Dim fld As Field
                     For nField As Integer = sel.Fields.Count To 1 Step -1
                         fld = sel.Fields(nField)
@@ -201,7 +201,7 @@ Partial Public Class CiteManager
     Private Sub CheckHighlightedToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckToolStripMenuItem.Click
         Try
             ' The highlighted row gets mark 7 before checking starts with bCheckOnlySelected set.
-            clbDatabase.SetProperty(clbDatabase.SelectedIndex, 4, 7)
+            clbDatabase.SetProperty(clbDatabase.SelectedIndex, pHighlight, cHighlight)
             bCheckOnlySelected = True
             StartCheckingPDF()
         Catch ex As System.Exception
@@ -222,7 +222,7 @@ Partial Public Class CiteManager
                 If (nItemRightClick >= 0 And nItemRightClick < 10000) Then
                     clbDatabase.SelectedIndex = nItemRightClick
                     ' Property 3 equal to 1 enables the update from Pubmed item for that row.
-                    If clbDatabase.GetProperty(nItemRightClick, 3) = 1 Then
+                    If clbDatabase.GetProperty(nItemRightClick, pPMID) = 1 Then
                         UpdateReferenceFromPubmedToolStripMenuItem.Enabled = True
                     Else
                         UpdateReferenceFromPubmedToolStripMenuItem.Enabled = False
@@ -262,46 +262,46 @@ Partial Public Class CiteManager
             Else
                 Dim itemSelected As Integer
                 itemSelected = clbDatabase.IndexFromPoint(e.X, e.Y)
-                If clbDatabase.GetProperty(itemSelected, 1) = 0 Then 'a section heading
+                If clbDatabase.GetProperty(itemSelected, pNotHeading) = 0 Then 'a section heading
                     If (ModifierKeys And Keys.Shift) <> 0 Then
                         ' Shift-click on a heading gives the heading and the rows up to the next
                         ' heading a temporary 2 in property 6. The next loop then sets those rows
                         ' to 0 and every other row to 1.
-                        clbDatabase.SetProperty(itemSelected, 6, 2)
+                        clbDatabase.SetProperty(itemSelected, pHeadingCollapse, 2)
                         For i As Integer = itemSelected + 1 To clbDatabase.Items.Count - 1
-                            If clbDatabase.GetProperty(i, 1) = 0 Then Exit For
-                            clbDatabase.SetProperty(i, 6, 2)
+                            If clbDatabase.GetProperty(i, pNotHeading) = 0 Then Exit For
+                            clbDatabase.SetProperty(i, pHeadingCollapse, 2)
                         Next
                         For i As Integer = 0 To clbDatabase.Items.Count - 1
-                            If clbDatabase.GetProperty(i, 6) = 2 Then
-                                clbDatabase.SetProperty(i, 6, 0)
+                            If clbDatabase.GetProperty(i, pHeadingCollapse) = 2 Then
+                                clbDatabase.SetProperty(i, pHeadingCollapse, 0)
                             Else
-                                clbDatabase.SetProperty(i, 6, 1)
+                                clbDatabase.SetProperty(i, pHeadingCollapse, 1)
                             End If
                         Next
                     ElseIf (ModifierKeys And Keys.Control) <> 0 Then
                         Dim nlevel As Byte
                         ' Ctrl-click toggles property 6 between 0 and 1 for the heading and every
                         ' row up to the next heading.
-                        If clbDatabase.GetProperty(itemSelected, 6) > 0 Then
+                        If clbDatabase.GetProperty(itemSelected, pHeadingCollapse) > 0 Then
                             nlevel = 0
                         Else
                             nlevel = 1
                         End If
-                        clbDatabase.SetProperty(itemSelected, 6, nlevel)
+                        clbDatabase.SetProperty(itemSelected, pHeadingCollapse, nlevel)
                         For i As Integer = itemSelected + 1 To clbDatabase.Items.Count - 1
-                            If clbDatabase.GetProperty(i, 1) = 0 Then Exit For
-                            clbDatabase.SetProperty(i, 6, nlevel)
+                            If clbDatabase.GetProperty(i, pNotHeading) = 0 Then Exit For
+                            clbDatabase.SetProperty(i, pHeadingCollapse, nlevel)
                         Next
                     End If
                 ElseIf (ModifierKeys And Keys.Control) <> 0 Then
-                    If clbDatabase.GetProperty(itemSelected, 1) = 1 Then 'a reference
+                    If clbDatabase.GetProperty(itemSelected, pNotHeading) = 1 Then 'a reference
                         ' A 7 in property 4 is the mark that the delete and merge commands act on.
                         ' Ctrl-click toggles it on a reference row.
-                        If clbDatabase.GetProperty(itemSelected, 4) = 7 Then
-                            clbDatabase.SetProperty(itemSelected, 4, 0)
+                        If clbDatabase.GetProperty(itemSelected, pHighlight) = cHighlight Then
+                            clbDatabase.SetProperty(itemSelected, pHighlight, 0)
                         Else
-                            clbDatabase.SetProperty(itemSelected, 4, 7)
+                            clbDatabase.SetProperty(itemSelected, pHighlight, cHighlight)
                         End If
                     End If
                 ElseIf (ModifierKeys And Keys.Shift) <> 0 Then
@@ -321,7 +321,7 @@ Partial Public Class CiteManager
                     ' Property 1 is 0 for section headings, so headings are never dragged. Not
                     ' False is -1 in VB, so the And keeps the property value when dragging is
                     ' allowed and gives 0 when it is disabled.
-                    If (itemFromIndex >= 0) AndAlso (clbDatabase.GetProperty(itemFromIndex, 1) And (Not bDisableDragDrop)) Then
+                    If (itemFromIndex >= 0) AndAlso (clbDatabase.GetProperty(itemFromIndex, pNotHeading) And (Not bDisableDragDrop)) Then
                         clbDatabase.DoDragDrop(clbDatabase.Items(itemFromIndex), DragDropEffects.Move)
                     End If
                 End If
@@ -341,14 +341,14 @@ Partial Public Class CiteManager
         Dim nlevel As Byte, i As Integer
         Try
             nlevel = 7
-            If clbDatabase.GetProperty(nFrom, 4) = 7 Then
+            If clbDatabase.GetProperty(nFrom, pHighlight) = cHighlight Then
                 nlevel = 0
             Else
                 nlevel = 7
             End If
             For i = nFrom To nTo
-                If clbDatabase.GetProperty(i, 1) = 1 Then
-                    clbDatabase.SetProperty(i, 4, nlevel)
+                If clbDatabase.GetProperty(i, pNotHeading) = 1 Then
+                    clbDatabase.SetProperty(i, pHighlight, nlevel)
                 End If
             Next
         Catch ex As System.Exception

@@ -31,7 +31,7 @@ Partial Public Class CiteManager
             ' nearest row whose property 1 is 0, which marks a heading row. The moved entry is
             ' retagged with that heading before the list is reordered.
             While ListIt >= 0
-                If clbDatabase.GetProperty(ListIt, 1) = 0 Then
+                If clbDatabase.GetProperty(ListIt, pNotHeading) = 0 Then
                     sHeading = clbDatabase.GetText(ListIt)
                     ' The greedy pattern spans from the first <Head> to the last </Head>, so an
                     ' entry is expected to hold one heading tag.
@@ -131,7 +131,7 @@ Partial Public Class CiteManager
             ' Only the entries after the selected heading are retagged. The loop stops at the next
             ' heading row.
             For iChanges = ListCnt + 1 To clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(iChanges, 1) = 0 Then
+                If clbDatabase.GetProperty(iChanges, pNotHeading) = 0 Then
                     Exit For
                     'end reached
                 End If

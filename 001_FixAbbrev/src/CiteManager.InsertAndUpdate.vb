@@ -20,10 +20,10 @@ Partial Public Class CiteManager
             With Globals.ThisAddIn.Application.Selection
                 ' The currently selected item is marked with 7 first, so it is always inserted
                 ' along with any other items that already carry 7.
-                clbDatabase.SetProperty(clbDatabase.SelectedIndex, 4, 7)
+                clbDatabase.SetProperty(clbDatabase.SelectedIndex, pHighlight, cHighlight)
                 Dim i As Integer
                 For i = 0 To clbDatabase.Items.Count - 1
-                    If clbDatabase.GetProperty(i, 4) = 7 Then
+                    If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then
                         sField = sField & sDB(i)
                         If bUpdateWhenInsertingRef = False Then
                             nValidRef = nValidRef + 1
@@ -147,7 +147,7 @@ Partial Public Class CiteManager
             ooImportListThreadEnd = New oImportListThreadEnd(AddressOf ImportListThreadEnd)
             ' The right-clicked item gets a 7, so it is among the items refreshed; the list is
             ' changed on its own thread.
-            Me.Invoke(ooCLBSetProperty, nItemRightClick, CByte(4), CByte(7))
+            Me.Invoke(ooCLBSetProperty, nItemRightClick, pHighlight, cHighlight)
             Try
 
                 Dim clbOneRef As New CustomCheckedListBox
@@ -170,7 +170,7 @@ Partial Public Class CiteManager
                     If sPMID <> "" Then
 
 
-                        If clbOneRef.GetProperty(i, 4) = 7 Then
+                        If clbOneRef.GetProperty(i, pHighlight) = cHighlight Then
 
                             sDB2(i) = OneCriteria(sPMID)
                             ' Each refreshed record goes back to the UI thread with its PMID as
@@ -469,9 +469,9 @@ Partial Public Class CiteManager
         Try
 
             For i = 0 To clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(i, 4) <> 7 Then clbDatabase.SetProperty(i, 4, 0)
+                If clbDatabase.GetProperty(i, pHighlight) <> cHighlight Then clbDatabase.SetProperty(i, pHighlight, 0)
             Next
-            clbDatabase.SetProperty(nItemRightClick, 4, 6)
+            clbDatabase.SetProperty(nItemRightClick, pHighlight, cToMergeColor)
             bItemSelectedToMerge = True
 
         Catch ex As Exception
@@ -486,8 +486,8 @@ Partial Public Class CiteManager
     Private Sub MergeWithSelectionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MergeWithSelectionToolStripMenuItem.Click
         Try
             For i = 0 To clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(i, 4) = 6 Then
-                    clbDatabase.SetProperty(i, 4, 0)
+                If clbDatabase.GetProperty(i, pHighlight) = cToMergeColor Then
+                    clbDatabase.SetProperty(i, pHighlight, 0)
                     MergeReference(i, nItemRightClick, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
                     Exit For
                 End If
@@ -532,9 +532,9 @@ Partial Public Class CiteManager
                 field.Result.HighlightColorIndex = WdColorIndex.wdAuto
             Next
             ' As in InsertInDoc, the selected item is added to the items marked 7.
-            clbDatabase.SetProperty(clbDatabase.SelectedIndex, 4, 7)
+            clbDatabase.SetProperty(clbDatabase.SelectedIndex, pHighlight, cHighlight)
             For i = 0 To clbDatabase.Items.Count - 1 '0.7.0
-                If clbDatabase.GetProperty(i, 4) = 7 Then
+                If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then
                     If i < 0 Then Exit Sub
                     sR = sDB(i)
                     sAU1 = Regex.Match(sR, "<AU1>(.*)</AU1>").Groups(1).Value
@@ -611,7 +611,7 @@ Partial Public Class CiteManager
 
 
             For i = 0 To clbDatabase.Items.Count - 1
-                clbDatabase.SetProperty(i, 4, 0)
+                clbDatabase.SetProperty(i, pHighlight, 0)
             Next
             bItemSelectedToMerge = False
         Catch ex As Exception

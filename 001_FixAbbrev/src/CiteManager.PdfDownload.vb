@@ -47,12 +47,12 @@ Partial Public Class CiteManager
 
                     ' Items whose property 2 is already 1 are marked as having a cached full text
                     ' and are skipped.
-                    If CLB.GetProperty(x, 2) = 0 Then
+                    If CLB.GetProperty(x, pPDF) = 0 Then
                         Dim nStatusFound As Byte = 0
                         If bCheckOnlySelected = True Then
                             ' In selected-only mode, only items whose property 4 is 7 are
                             ' searched.
-                            If CLB.GetProperty(x, 4) = 7 Then
+                            If CLB.GetProperty(x, pHighlight) = cHighlight Then
                                 nStatusFound = FindOnePDF(x, spath, sFullPath, CLB, DB)
                             End If
                         Else
@@ -63,7 +63,7 @@ Partial Public Class CiteManager
                             ' changed during the scan. From then on no more properties are set by
                             ' index, and CompleteCheckingFreePDF runs once at the end.
                             If Me.Invoke(New Func(Of String)(Function() clbDatabase.GetText(x))) = CLB.GetText(x) Then
-                                Me.Invoke(ooCLBSetProperty, x, CByte(2), CByte(1))
+                                Me.Invoke(ooCLBSetProperty, x, pPDF, CByte(1))
                             Else
                                 bFlag = True
                             End If
@@ -141,7 +141,7 @@ Partial Public Class CiteManager
             ooMyLog = New oMyLog(AddressOf MyLog)
             ' Only items whose property 1 is 1 are searched. Others return 0 without changing
             ' icons.
-            If CLB.GetProperty(nIndex, 1) <> 1 Then Exit Function
+            If CLB.GetProperty(nIndex, pNotHeading) <> 1 Then Exit Function
             ' A PMID of 4 to 9 digits is required, and the URL below extracts it with the same
             ' pattern.
             If System.Text.RegularExpressions.Regex.IsMatch(DB(nIndex), "<PMID>\d{4,9}</PMID>") = False Then  'no pmid
@@ -149,7 +149,7 @@ Partial Public Class CiteManager
                 Exit Function
             End If
 
-            Me.Invoke(ooCLBDatabaseSetProperty, nIndex, CByte(4), 1, CLB)
+            Me.Invoke(ooCLBDatabaseSetProperty, nIndex, pHighlight, 1, CLB)
 
             Dim sName As String
             Dim sSelect As String
@@ -236,12 +236,12 @@ Partial Public Class CiteManager
             ' Property 4 ends as 2 after a download, 3 when the file already existed and 4 when
             ' nothing was found; 1 is set while the search runs. The status is returned.
             If nStatusFound = 1 Then
-                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, CByte(4), 2, CLB) 'clear search icon
-                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, 2, 1, CLB) 'has full text cache
+                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, pHighlight, 2, CLB) 'clear search icon
+                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, pPDF, 1, CLB) 'has full text cache
             ElseIf nStatusFound = 2 Then
-                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, CByte(4), 3, CLB)  'file exist in pdf folder
+                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, pHighlight, 3, CLB)  'file exist in pdf folder
             Else
-                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, CByte(4), 4, CLB) 'not found
+                Me.Invoke(ooCLBDatabaseSetProperty, nIndex, pHighlight, 4, CLB) 'not found
             End If
         Catch ex As Exception
             Me.Invoke(ooMyLog, "Error...FindOnePDF")

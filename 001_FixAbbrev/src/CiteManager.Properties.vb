@@ -28,7 +28,7 @@ Partial Public Class CiteManager
         Get
             Dim sList As String = ""
             For j As Integer = 0 To clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(j, 4) = 7 Then
+                If clbDatabase.GetProperty(j, pHighlight) = cHighlight Then
                     If sList = "" Then
                         sList = Get4PtData(j)
                     Else

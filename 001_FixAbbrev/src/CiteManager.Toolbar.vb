@@ -14,7 +14,7 @@ Partial Public Class CiteManager
         'Opens form for user to find PMID or Google and add manualy to database
         Try
             ' The currently selected reference is marked with 7 before the import form opens.
-            Me.clbDatabase.SetProperty(clbDatabase.SelectedIndex, 4, 7)
+            Me.clbDatabase.SetProperty(clbDatabase.SelectedIndex, pHighlight, cHighlight)
 
             If IsNothing(tImportForm) Then
                 tImportForm = New Thread(AddressOf ImportListThread)
@@ -268,7 +268,7 @@ Partial Public Class CiteManager
         'Sets all database cib to blue
         Try
             For n As Integer = 0 To Me.clbDatabase.Items.Count - 1
-                Me.clbDatabase.SetProperty(n, 4, 7)
+                Me.clbDatabase.SetProperty(n, pHighlight, cHighlight)
             Next
         Catch ex As Exception
             Me.MyLog("Error...CheckMarksToolStripMenuItem_Click")
@@ -280,8 +280,8 @@ Partial Public Class CiteManager
         Try
             For n As Integer = 0 To Me.clbDatabase.Items.Count - 1
                 ' Only the mark value 7 is reset. Any other value of property 4 is left as it is.
-                If Me.clbDatabase.GetProperty(n, 4) = 7 Then
-                    Me.clbDatabase.SetProperty(n, 4, 0)
+                If Me.clbDatabase.GetProperty(n, pHighlight) = cHighlight Then
+                    Me.clbDatabase.SetProperty(n, pHighlight, 0)
                 End If
             Next
         Catch ex As Exception
@@ -324,9 +324,9 @@ Partial Public Class CiteManager
 
                 Next
                 If b = True Then
-                    Me.clbDatabase.SetProperty(n1, 6, 0)
+                    Me.clbDatabase.SetProperty(n1, pHeadingCollapse, 0)
                 Else
-                    Me.clbDatabase.SetProperty(n1, 6, 1)
+                    Me.clbDatabase.SetProperty(n1, pHeadingCollapse, 1)
                 End If
             Next
         Catch ex As Exception
@@ -342,7 +342,7 @@ Partial Public Class CiteManager
         Me.clbDatabase.bHoldRefresh = True
         For n As Integer = Me.clbDatabase.Items.Count - 1 To 0 Step -1
 
-            Me.clbDatabase.SetProperty(n, 6, 0)
+            Me.clbDatabase.SetProperty(n, pHeadingCollapse, 0)
             Me.tbCLBSearch.Text = ""
         Next
         Me.clbDatabase.bHoldRefresh = False
@@ -393,7 +393,7 @@ Partial Public Class CiteManager
             ' to 0, and uses its text as the heading name. If none is found, the heading becomes
             ' empty.
             For n As Integer = Me.nItemRightClick To 0 Step -1
-                If Me.clbDatabase.GetProperty(n, 1) = 0 Then   'Get last preceding heading from point of insertion
+                If Me.clbDatabase.GetProperty(n, pNotHeading) = 0 Then   'Get last preceding heading from point of insertion
                     s = Me.clbDatabase.GetText(n)
                     Exit For
                 End If
@@ -405,7 +405,7 @@ Partial Public Class CiteManager
             For n As Integer = Me.clbDatabase.Items.Count - 1 To 0 Step -1
                 ' Property 4 equal to 7 marks an item as selected for the move. The All and None
                 ' menu items set and clear this mark.
-                If Me.clbDatabase.GetProperty(n, 4) = 7 Then
+                If Me.clbDatabase.GetProperty(n, pHighlight) = cHighlight Then
                     ' Items already inside the destination block are skipped. nChanged widens that
                     ' block as moved items pile up below the insertion point.
                     If n < Me.nItemRightClick - 1 Or n > Me.nItemRightClick + nChanged Then
