@@ -147,7 +147,7 @@ Public Class CustomCheckedListBox
     Protected Overrides Sub OnDragOver(ByVal drgevent As System.Windows.Forms.DragEventArgs)
         With Me
             Dim gRect As System.Drawing.Graphics
-            Dim color1 As Color
+            Dim markerColor As Color
             Dim clientPoint As Point
             Dim nIndex As Integer
             Dim rectToDraw As Rectangle
@@ -160,14 +160,14 @@ Public Class CustomCheckedListBox
                 If (Control.ModifierKeys And Keys.Control) = 0 Then
                     rectToDraw = New Rectangle(0, rectToDraw.Y, .Bounds.Width, 1)
                 End If
-                color1 = Color.Brown
+                markerColor = Color.Brown
                 gRect = .CreateGraphics()
                 If _rectLast.Height = 0 Then
-                    gRect.DrawRectangle(New Pen(color1, 1.0!), rectToDraw)
+                    gRect.DrawRectangle(New Pen(markerColor, 1.0!), rectToDraw)
                     _rectLast = rectToDraw
                 ElseIf Not (_rectLast.Y = rectToDraw.Y) Then
                     gRect.DrawRectangle(New Pen(.BackColor, 1.0!), _rectLast)
-                    gRect.DrawRectangle(New Pen(color1, 1.0!), rectToDraw)
+                    gRect.DrawRectangle(New Pen(markerColor, 1.0!), rectToDraw)
                     _rectLast = rectToDraw
                 End If
             End If
