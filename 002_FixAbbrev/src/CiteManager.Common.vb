@@ -652,7 +652,7 @@ Partial Public Class CiteManager
                 If sDBHead = "" Then : sOriginal = Regex.Replace(sOriginal, "<Head>(.*)</Head>", "<Head>" & sHead & "</Head>") : End If
                 sDB(ID) = sOriginal
                 clbDatabase.SelectedIndex = ID
-                clbDatabase.SetProperty(clbDatabase.Items.Count - 1, 4, 7)
+                clbDatabase.SetProperty(clbDatabase.Items.Count - 1, pHighlight, cHighlight)
                 If Globals.ThisAddIn.TaskPaneRefMan.Visible = True Then : Globals.ThisAddIn.RefManReference = sDB(clbDatabase.SelectedIndex) : End If
             Else
                 ' Display text such as "[2010 Smith] Title". It is also the key for the duplicate
@@ -670,7 +670,7 @@ Partial Public Class CiteManager
                     'The reference in the document will also be updated with current database info
                     sDB.Item(ID) = sReference
                     clbDatabase.SelectedIndex = ID
-                    clbDatabase.SetProperty(clbDatabase.Items.Count - 1, 4, 7)
+                    clbDatabase.SetProperty(clbDatabase.Items.Count - 1, pHighlight, cHighlight)
                     If Globals.ThisAddIn.TaskPaneRefMan.Visible = True Then : Globals.ThisAddIn.RefManReference = sDB(clbDatabase.SelectedIndex) : End If
                     ' The display text is rebuilt because year, author or title may have changed.
                     clbDatabase.Items.Item(ID) = c10000000 & sFirstPart
@@ -688,7 +688,7 @@ Partial Public Class CiteManager
                     'The reference in the document will also be updated with current database info. The previous contents of the reference  (before database item update) will be use as a criterium for the update
                     sDB.Item(ID) = sReference
                     clbDatabase.SelectedIndex = ID
-                    clbDatabase.SetProperty(clbDatabase.Items.Count - 1, 4, 7)
+                    clbDatabase.SetProperty(clbDatabase.Items.Count - 1, pHighlight, cHighlight)
                     If Globals.ThisAddIn.TaskPaneRefMan.Visible = True Then : Globals.ThisAddIn.RefManReference = sDB(clbDatabase.SelectedIndex) : End If
                     clbDatabase.Items.Item(ID) = c10000000 & sFirstPart
 
@@ -709,7 +709,7 @@ Partial Public Class CiteManager
                         End If
                         ' The last item is selected whether or not a new one was added.
                         clbDatabase.SelectedIndex = clbDatabase.Items.Count - 1
-                        clbDatabase.SetProperty(clbDatabase.Items.Count - 1, 4, 7)
+                        clbDatabase.SetProperty(clbDatabase.Items.Count - 1, pHighlight, cHighlight)
                         If Globals.ThisAddIn.TaskPaneRefMan.Visible = True Then : Globals.ThisAddIn.RefManReference = sDB(clbDatabase.SelectedIndex) : End If
                     ElseIf ID = -1 Then
                         'Check a reference is already in the database and if so, return its value via the reference ID
@@ -723,7 +723,7 @@ Partial Public Class CiteManager
                             sDB.Add(sReference)
                         End If
                         clbDatabase.SelectedIndex = clbDatabase.Items.Count - 1
-                        clbDatabase.SetProperty(clbDatabase.Items.Count - 1, 4, 7)
+                        clbDatabase.SetProperty(clbDatabase.Items.Count - 1, pHighlight, cHighlight)
                         If Globals.ThisAddIn.TaskPaneRefMan.Visible = True Then : Globals.ThisAddIn.RefManReference = sDB(clbDatabase.SelectedIndex) : End If
                     End If
                 End If
@@ -740,7 +740,7 @@ Partial Public Class CiteManager
             bInternalSelectionChange = True
             ' Tags the selected item so the Finally block can find it after the move and select it
             ' again.
-            clbDatabase.SetProperty(clbDatabase.SelectedIndex, 5, 1)
+            clbDatabase.SetProperty(clbDatabase.SelectedIndex, pMarkSelection, 1)
             Dim nn As Integer
             ' Array.Sort reorders its key array in place, so a copy of the keys is needed to sort
             ' sDB the same way. Sorting identical keys with the same algorithm gives the same
@@ -779,9 +779,9 @@ Partial Public Class CiteManager
             'reset table to initial settings (only one checkbox item bxSelect can be selected)
             Try
                 For i As Integer = 0 To clbDatabase.Items.Count - 1
-                    If clbDatabase.GetProperty(i, 5) = 1 Then
+                    If clbDatabase.GetProperty(i, pMarkSelection) = 1 Then
                         clbDatabase.SelectedIndex = i
-                        clbDatabase.SetProperty(i, 5, 0)
+                        clbDatabase.SetProperty(i, pMarkSelection, 0)
                     End If
                 Next
             Catch ex As Exception
@@ -796,7 +796,7 @@ Partial Public Class CiteManager
 
         Try
             bInternalSelectionChange = True
-            clbDatabase.SetProperty(clbDatabase.SelectedIndex, 5, 1)
+            clbDatabase.SetProperty(clbDatabase.SelectedIndex, pMarkSelection, 1)
             Dim nn As Integer
             ' Same pairing scheme as SortDBn, with string keys.
             Dim s2(nCount) As String
@@ -830,9 +830,9 @@ Partial Public Class CiteManager
             'reset table to initial settings (only one checkbox item bxSelect can be selected)
             Try
                 For i As Integer = 0 To clbDatabase.Items.Count - 1
-                    If clbDatabase.GetProperty(i, 5) = 1 Then
+                    If clbDatabase.GetProperty(i, pMarkSelection) = 1 Then
                         clbDatabase.SelectedIndex = i
-                        clbDatabase.SetProperty(i, 5, 0)
+                        clbDatabase.SetProperty(i, pMarkSelection, 0)
                     End If
                 Next
             Catch ex As Exception

@@ -19,7 +19,7 @@ Partial Public Class CiteManager
             For i As Integer = 0 To clbDatabase.Items.Count - 1
                 ' Clears property 4 on every item, so only items matched below keep the value set
                 ' by HighlightRefInDB.
-                clbDatabase.SetProperty(i, 4, 0)
+                clbDatabase.SetProperty(i, pHighlight, 0)
             Next
             bItemSelectedToMerge = False
 
@@ -72,7 +72,7 @@ Partial Public Class CiteManager
             For i As Integer = 0 To clbDatabase.Items.Count - 1
                 Dim tmp As String = clbDatabase.GetText(i)
                 If InStr(tmp, sRef) <> 0 Then
-                    clbDatabase.SetProperty(i, 4, 7)
+                    clbDatabase.SetProperty(i, pHighlight, cHighlight)
                 End If
             Next
         Catch ex As Exception
@@ -307,7 +307,7 @@ Partial Public Class CiteManager
         Try
             If j = 0 Then
                 For cnt = 0 To clbDatabase.Items.Count - 1
-                    clbDatabase.SetProperty(cnt, 4, 0)
+                    clbDatabase.SetProperty(cnt, pHighlight, 0)
                 Next
             End If
         Catch ex As Exception

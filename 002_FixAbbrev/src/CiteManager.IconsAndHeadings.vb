@@ -115,8 +115,8 @@ Partial Public Class CiteManager
                 ' "3-[Smith 2001] Title" gives "Smith2001".
                 sSearch = Regex.Match(sDisplayString, "\[(.*?)\]").Groups(1).Value
                 sSearch = Regex.Replace(sSearch, " *", "")
-                If clbDatabase.GetProperty(i, 1) = 1 Then
-                    If bRemoveHighlight = 1 Then clbDatabase.SetProperty(i, 4, 0)
+                If clbDatabase.GetProperty(i, pNotHeading) = 1 Then
+                    If bRemoveHighlight = 1 Then clbDatabase.SetProperty(i, pHighlight, 0)
                     ' A leading number or <...> tag before "-[" or "-<" is split off here and put
                     ' back below, so "3-[Smith2001]..." keeps its "3-" prefix.
                     nPreText = Regex.Match(sDisplayString, "(\d+|<.*>)-(<|\[)").Groups(1).Value
@@ -124,10 +124,10 @@ Partial Public Class CiteManager
                     If bContinueToEnable Then
                         ' A True Boolean is -1 in VB, so "* -1" stores 1 for found and 0 for not
                         ' found.
-                        clbDatabase.SetProperty(i, 2, findPDF(sSearch, sPath, False) * -1)
+                        clbDatabase.SetProperty(i, pPDF, findPDF(sSearch, sPath, False) * -1)
                     End If
                     ' This test accepts a PMID of 4 to 9 digits.
-                    clbDatabase.SetProperty(i, 3, Regex.IsMatch(sDB(i), "<PMID>\d{4,9}</PMID>") * -1)
+                    clbDatabase.SetProperty(i, pPMID, Regex.IsMatch(sDB(i), "<PMID>\d{4,9}</PMID>") * -1)
                     If nPreText <> "" Then
                         clbDatabase.SetText(i, nPreText & "-" & sDisplayString)
                     Else
@@ -269,7 +269,7 @@ Partial Public Class CiteManager
                 ' Rows are removed from the end so the remaining indices stay valid. sDB is
                 ' trimmed in step to stay aligned.
                 For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
-                    If clbDatabase.GetProperty(i, 1) = 0 Then
+                    If clbDatabase.GetProperty(i, pNotHeading) = 0 Then
                         clbDatabase.Items.RemoveAt(i)
                         sDB.RemoveAt(i)
                     End If
@@ -495,11 +495,11 @@ Partial Public Class CiteManager
                                          End Sub))
                 For i As Integer = 0 To clbTemp.Items.Count - 1
                     ' Only rows without a local PDF are checked.
-                    If clbTemp.GetProperty(i, 2) = 0 Then
+                    If clbTemp.GetProperty(i, pPDF) = 0 Then
                         Dim bfoundPDF As Byte = 0
                         If bCheckOnlySelected Then
                             ' Property 4 must be 7 for a row to count in selected-only mode.
-                            If (clbTemp.GetProperty(i, 4) = 7) Then bfoundPDF = FindOnePDF(i, sDocPath, sNewPath, clbTemp, sdbTemp)
+                            If (clbTemp.GetProperty(i, pHighlight) = cHighlight) Then bfoundPDF = FindOnePDF(i, sDocPath, sNewPath, clbTemp, sdbTemp)
                         Else
                             bfoundPDF = FindOnePDF(i, sDocPath, sNewPath, clbTemp, sdbTemp)
                         End If
@@ -507,7 +507,7 @@ Partial Public Class CiteManager
                             If bFoundSomeFullTextFree = False Then
                                 ' check to make sure index did not change due to sort
                                 If Invoke(New Func(Of String)(Function() clbDatabase.GetText(i))) = clbTemp.GetText(i) Then
-                                    Invoke(ooCLBSetProperty, i, CByte(2), CByte(1))
+                                    Invoke(ooCLBSetProperty, i, pPDF, CByte(1))
                                 Else
                                     bFoundSomeFullTextFree = True
                                 End If

@@ -19,11 +19,11 @@ Partial Public Class CiteManager
             sSelection = Globals.ThisAddIn.Application.Selection
             ' The selected list item gets the value 7 as well, so the loop below includes it along
             ' with the ticked items.
-            clbDatabase.SetProperty(clbDatabase.SelectedIndex, 4, 7)
+            clbDatabase.SetProperty(clbDatabase.SelectedIndex, pHighlight, cHighlight)
 
             'get the RID from all ticked refs
             For nCount = 0 To clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(nCount, 4) = 7 Then 'need to find only highlight ref
+                If clbDatabase.GetProperty(nCount, pHighlight) = cHighlight Then 'need to find only highlight ref
                     CitePrefix = CitePrefix & sDB.Item(nCount)
 
                     If bUpdateWhenInsertingRef = False Then
@@ -144,7 +144,7 @@ Partial Public Class CiteManager
             ooImportListThreadEnd = AddressOf ImportListThreadEnd
 
             ' The list is changed on its own thread.
-            Me.Invoke(ooCLBSetProperty, nItemRightClick, CByte(4), CByte(7))
+            Me.Invoke(ooCLBSetProperty, nItemRightClick, pHighlight, cHighlight)
 
             Try
 
@@ -167,7 +167,7 @@ Partial Public Class CiteManager
                 For nID = 0 To pubcheck_clb.Items.Count - 1
                     sPMID = Regex.Match(CStr(sMergedDB2(nID)), "<PMID>(.*)</PMID>").Groups(1).Value
                     If sPMID <> "" Then
-                        If pubcheck_clb.GetProperty(nID, 4) = 7 Then 'only check ticked items
+                        If pubcheck_clb.GetProperty(nID, pHighlight) = cHighlight Then 'only check ticked items
                             Dim sRes As String = OneCriteria(sPMID)
                             ' The parsed reference is handed to ImportListThreadEnd on the UI
                             ' thread through Invoke, and the worker waits until it returns.
@@ -473,11 +473,11 @@ getout:
             For nItem = 0 To clbDatabase.Items.Count - 1
                 ' Items with the value 7 are kept, and all others are reset to 0 so that only one
                 ' item can carry the merge value 6.
-                If clbDatabase.GetProperty(nItem, 4) <> 7 Then
-                    clbDatabase.SetProperty(nItem, 4, 0)
+                If clbDatabase.GetProperty(nItem, pHighlight) <> cHighlight Then
+                    clbDatabase.SetProperty(nItem, pHighlight, 0)
                 End If
             Next
-            clbDatabase.SetProperty(nItemRightClick, 4, 6)
+            clbDatabase.SetProperty(nItemRightClick, pHighlight, cToMergeColor)
             bItemSelectedToMerge = True
         Catch ex As Exception
             MyLog("Error...SelectToMergeToolStripMenuItem_Click")
@@ -489,8 +489,8 @@ getout:
         Try
             For nItem = 0 To clbDatabase.Items.Count - 1
                 ' The first item marked 6 is cleared and then merged into the right-clicked item.
-                If clbDatabase.GetProperty(nItem, 4) = 6 Then
-                    clbDatabase.SetProperty(nItem, 4, 0)
+                If clbDatabase.GetProperty(nItem, pHighlight) = cToMergeColor Then
+                    clbDatabase.SetProperty(nItem, pHighlight, 0)
                     Me.MergeReference(nItem, nItemRightClick, Globals.ThisAddIn.Application.ActiveDocument.TrackRevisions)
                     Exit For
                 End If
@@ -525,11 +525,11 @@ getout:
                 myField.Result.HighlightColorIndex = Microsoft.Office.Interop.Word.WdColorIndex.wdNoHighlight
             Next
 
-            clbDatabase.SetProperty(clbDatabase.SelectedIndex, 4, 7)
+            clbDatabase.SetProperty(clbDatabase.SelectedIndex, pHighlight, cHighlight)
 
 
             For nID = 0 To clbDatabase.Items.Count - 1
-                If clbDatabase.GetProperty(nID, 4) = 7 Then
+                If clbDatabase.GetProperty(nID, pHighlight) = cHighlight Then
                     If nID < 0 Then
                         Exit Sub
                     End If

@@ -75,12 +75,12 @@ Partial Public Class CiteManager
 
             ' Only items whose property 1 is 1 or 3 are searched; anything else returns 0 without
             ' touching the item.
-            If CLB.GetProperty(nIndex, 1) = 1 OrElse CLB.GetProperty(nIndex, 1) = 3 Then
+            If CLB.GetProperty(nIndex, pNotHeading) = 1 OrElse CLB.GetProperty(nIndex, pNotHeading) = 3 Then
                 ' A PMID of 4 to 9 digits is required; OpenWeb and OpenPMIDInPubmed accept 5 to
                 ' 11.
                 If Regex.IsMatch(DB.Item(nIndex), "<PMID>\d{4,9}</PMID>") Then
                     ' Control.Invoke runs the list update on the thread that owns the panel.
-                    Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(4), CInt(1), CLB})
+                    Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, pHighlight, CInt(1), CLB})
 
                     Dim sCLBText As String = CLB.GetText(nIndex)
 
@@ -162,14 +162,14 @@ Partial Public Class CiteManager
                     ' found; 1 was set while searching.
                     If bSuccess = 1 Then
 
-                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(4), CInt(2), CLB})
-                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(2), CInt(1), CLB})
+                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, pHighlight, CInt(2), CLB})
+                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, pPDF, CInt(1), CLB})
                     ElseIf bSuccess = 2 Then
 
-                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(4), CInt(3), CLB})
+                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, pHighlight, CInt(3), CLB})
                     Else
 
-                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, CByte(4), CInt(4), CLB})
+                        Invoke(ooCLBDatabaseSetProperty, New Object() {nIndex, pHighlight, CInt(4), CLB})
                     End If
                 Else
                     Msg.Text = "No PMID"

@@ -98,7 +98,7 @@ Partial Public Class CiteManager
             For i As Integer = nCount To 0 Step -1
                 'Start from the top of the list. Do a quick check on the revision property
                 'Unfortunately, this property is not always reliable (e.g. when deleting a record it goes to 0 and its copy keeps the old nr of revisions)
-                If clbDatabase.GetProperty(i, 1) = 0 Then
+                If clbDatabase.GetProperty(i, pNotHeading) = 0 Then
                     clbDatabase.Items.RemoveAt(i)
                     sDB.RemoveAt(i)
                 Else

@@ -19,7 +19,7 @@ Partial Public Class CiteManager
 
     Private Sub ImportListbetaToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ImportListbetaToolStripMenuItem.Click
         Try
-            clbDatabase.SetProperty(clbDatabase.SelectedIndex, 4, 7)
+            clbDatabase.SetProperty(clbDatabase.SelectedIndex, pHighlight, cHighlight)
             If IsNothing(tImportForm) Then
                 ' A finished thread cannot be started again. Start throws in that case, and the
                 ' handler then replaces it with a new thread.
@@ -226,7 +226,7 @@ Partial Public Class CiteManager
     Private Sub AllToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AllToolStripMenuItem.Click
         Try
             For i As Integer = 0 To clbDatabase.Items.Count - 1
-                clbDatabase.SetProperty(i, 4, 7)
+                clbDatabase.SetProperty(i, pHighlight, cHighlight)
             Next
         Catch ex As Exception
             MyLog("Error...CheckMarksToolStripMenuItem_Click")
@@ -238,7 +238,7 @@ Partial Public Class CiteManager
             For i As Integer = 0 To clbDatabase.Items.Count - 1
                 ' None clears only items holding the value 7 that All sets. Other values of
                 ' property 4 are left as they are.
-                If clbDatabase.GetProperty(i, 4) = 7 Then clbDatabase.SetProperty(i, 4, 0)
+                If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then clbDatabase.SetProperty(i, pHighlight, 0)
             Next
         Catch ex As Exception
             MyLog("Error...CheckMarksToolStripMenuItem_Click")
@@ -275,9 +275,9 @@ Partial Public Class CiteManager
                     If bFound = False Then Exit For
                 Next
                 If bFound Then
-                    clbDatabase.SetProperty(i, 6, 0)
+                    clbDatabase.SetProperty(i, pHeadingCollapse, 0)
                 Else
-                    clbDatabase.SetProperty(i, 6, 1)
+                    clbDatabase.SetProperty(i, pHeadingCollapse, 1)
                 End If
             Next i
         Catch ex As Exception
@@ -291,7 +291,7 @@ Partial Public Class CiteManager
     Private Sub lblRemoveSearch_Click(sender As System.Object, e As System.EventArgs) Handles lblRemoveSearch.Click
         clbDatabase.bHoldRefresh = True
         For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
-            clbDatabase.SetProperty(i, 6, 0)
+            clbDatabase.SetProperty(i, pHeadingCollapse, 0)
             tbCLBSearch.Text = ""
         Next i
         clbDatabase.bHoldRefresh = False
@@ -335,7 +335,7 @@ Partial Public Class CiteManager
             ' The heading is the nearest item at or above the right-clicked one whose property 1
             ' is 0. If there is none, sHead stays empty.
             For i As Integer = nItemRightClick To 0 Step -1
-                If clbDatabase.GetProperty(i, 1) = 0 Then
+                If clbDatabase.GetProperty(i, pNotHeading) = 0 Then
                     sHead = clbDatabase.GetText(i)
                     Exit For
                 End If
@@ -345,7 +345,7 @@ Partial Public Class CiteManager
             ' Walking upward and inserting each checked item at the same index keeps the moved
             ' items in their original order.
             For i As Integer = clbDatabase.Items.Count - 1 To 0 Step -1
-                If clbDatabase.GetProperty(i, 4) = 7 Then
+                If clbDatabase.GetProperty(i, pHighlight) = cHighlight Then
                     ' Items between nItemRightClick - 1 and nItemRightClick + nMoved are the block
                     ' already at the target or just inserted there, so they are not moved again.
                     If (i < nItemRightClick - 1 Or i > nItemRightClick + nMoved) Then
