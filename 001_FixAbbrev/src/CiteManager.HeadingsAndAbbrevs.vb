@@ -378,7 +378,7 @@ Partial Public Class CiteManager
         Try
             Dim doc As Word.Document = Globals.ThisAddIn.Application.ActiveDocument
             Dim i As Integer
-            Dim iSmtn As Integer
+            Dim nCount As Integer
 
             Dim sName As String
             Dim sNames() As String
@@ -395,7 +395,7 @@ Partial Public Class CiteManager
             ' sNames is filled from index 1, and index 0 stays unused. It holds at most 999 names.
             ' Beyond that the assignment throws and the listing stops with a log entry.
             ReDim sNames(999)
-            iSmtn = 0
+            nCount = 0
             For i = 0 To clbDatabase.Items.Count - 1
                 ' Takes the first bracketed text of each row with all spaces removed. Rows without
                 ' brackets add nothing.
@@ -403,12 +403,12 @@ Partial Public Class CiteManager
                 sName = Regex.Replace(sName, " *", "") 'remove any spaces
 
                 If sName <> "" Then
-                    iSmtn += 1
-                    sNames(iSmtn) = sName
+                    nCount += 1
+                    sNames(nCount) = sName
 
                 End If
             Next
-            AddSubDir(RootDir, NodeNew, iSmtn, sNames)
+            AddSubDir(RootDir, NodeNew, nCount, sNames)
         Catch ex As Exception
             MyLog("Error...lblResourcesList_Click")
         End Try
@@ -422,7 +422,7 @@ Partial Public Class CiteManager
             Dim DirectoryList() As DirectoryInfo
             Dim i As Integer
             Dim Fi As System.IO.FileInfo
-            Dim iSmtn As Integer
+            Dim j As Integer
 
             ' Only files inside subfolders are listed, not files directly in the document folder.
             ' Subfolders are added recursively before their own files.
@@ -433,10 +433,10 @@ Partial Public Class CiteManager
                 RootFiles = DirectoryList(i).GetFiles("*.*")
                 For Each Fi In RootFiles
                     bFound = False
-                    For iSmtn = 1 To nNamesCount
+                    For j = 1 To nNamesCount
                         ' The greedy pattern takes the name before the last dot. A file whose base
                         ' name equals a bracketed list name is left out of the tree.
-                        If Regex.Match(Fi.Name, "(.*)\.").Groups(1).Value = sNames(iSmtn) Then
+                        If Regex.Match(Fi.Name, "(.*)\.").Groups(1).Value = sNames(j) Then
                             bFound = True
                             Exit For
                         End If

@@ -310,7 +310,7 @@ Partial Public Class CiteManager
 
             Dim sDBVal As New ArrayList
 
-            Dim D2 As New CustomCheckedListBox
+            Dim tempCLB As New CustomCheckedListBox
             ReDim Preserve arrHeading(nHeadingIndex)
             ' Slot 0 of arrHeading is never filled, and Array.Sort puts Nothing before any string,
             ' so slot 0 stays empty and headings 1 to nHeadingIndex come out in alphabetical
@@ -321,21 +321,21 @@ Partial Public Class CiteManager
                 ' rows, including the heading rows.
                 sDBVal.Add("")
                 sHeading = arrHeading(idxCurHeading)
-                D2.Items.Add(vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & sHeading)
+                tempCLB.Items.Add(vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & vbNullChar & sHeading)
                 ' Rows are taken in their current order under each heading, which is why the sort
                 ' runs before HeadingsOn.
                 For n = 0 To clbDatabase.Items.Count - 1
                     If y(n) = sHeading Then
                         sDBVal.Add(sDB(n))
-                        D2.Items.Add(clbDatabase.Items(n))
+                        tempCLB.Items.Add(clbDatabase.Items(n))
                     End If
                 Next
             Next
             clbDatabase.Items.Clear()
             Dim objArrayItem As Object
-            ' The regrouped rows are built in D2 first, so clbDatabase is cleared only after
+            ' The regrouped rows are built in tempCLB first, so clbDatabase is cleared only after
             ' grouping succeeds.
-            For Each objArrayItem In D2.Items
+            For Each objArrayItem In tempCLB.Items
                 clbDatabase.Items.Add(objArrayItem)
             Next
             sDB = sDBVal
