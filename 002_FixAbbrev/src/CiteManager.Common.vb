@@ -569,8 +569,8 @@ Partial Public Class CiteManager
     Public Sub AddRef(ByRef sAU1 As String, ByRef sYR As String, ByRef sAUs() As String, ByRef nAU As Integer, Optional ByRef sTI As String = "", Optional ByRef sJN As String = "", Optional ByRef sVO As String = "", Optional ByRef sPG As String = "", Optional ByRef sPMID As String = "", Optional ByRef sAbstract As String = "", Optional ByRef sPST As String = "", Optional ByRef ID As Integer = -2, Optional ByRef sNotes As String = "", Optional ByRef sHead As String = "", Optional ByVal bForceUpdate As Byte = 0)
         'Procedure to add a reference to the database
         Try
-            Dim DocApp2 As word.Application = Globals.ThisAddIn.Application
-            Dim myDoc As word.Document = DocApp2.ActiveDocument
+            Dim wordApp As word.Application = Globals.ThisAddIn.Application
+            Dim myDoc As word.Document = wordApp.ActiveDocument
 
             If sAU1 = "" Then : sAU1 = "NoAuthors" : End If
             ' Keeps everything before the last comma and drops its spaces, e.g. "van der Berg, J"

@@ -44,8 +44,6 @@ Partial Public Class CiteManager
             ' ".
             sStatus = Regex.Match(sRefBase, "^PST - (.*)").Groups(1).Value
 
-            Dim sCleanedAuthen As String
-            sCleanedAuthen = "[" & sYear & " " & sAuthor & "] " & sTitle
 
             sAuthor1 = Regex.Replace(sAuthor1, "<AU1>", "")
             If sStatus = "aheadofprint" Then

@@ -304,10 +304,9 @@ Sub MergeReference(ByVal itemFromIndex As Integer, ByVal itemtoindex As Integer,
 
             'There is a funny glitch in the Checklist - adding text to the box also inserts a '/r/n'
 
-            Dim tb01 As TextBox = tbEditHeading
-            Dim sText As String = tb01.Text
+            Dim sText As String = tbEditHeading.Text
             clbDatabase.SetText(clbDatabase.SelectedIndex, sText)
-            tb01.Text = sText
+            tbEditHeading.Text = sText
 
             If Not doc.Fields.Count = 0 Then
 

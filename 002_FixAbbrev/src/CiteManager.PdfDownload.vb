@@ -409,12 +409,12 @@ Partial Public Class CiteManager
 
             Dim bFound As Boolean
             Dim sField As Word.Field
-            Dim ZZZ, sPMID, sCite, sFSCite As String
+            Dim sCode, sPMID, sCite, sFSCite As String
             Dim a() As String
             sCite = CStr(sDB(nIndex))
             ' Greedy match spans from the first <PMID> to the last </PMID> in the entry.
             sPMID = Regex.Match(sCite, "<PMID>(.*)</PMID>").Groups(1).Value()
-            ZZZ = ""
+            sCode = ""
 
             ' Exit Sub here still runs Finally, so revision tracking is restored on this path too.
             If doc.Fields.Count = 0 Then Exit Sub
@@ -422,18 +422,18 @@ Partial Public Class CiteManager
                 If Not IsNothing(sField.Code.Text) Then
                     bFound = False
                     sFSCite = " ADDIN " + "FS.CITE <FSCite>"
-                    ZZZ = sField.Code.Text
+                    sCode = sField.Code.Text
 
 
-                    If Regex.IsMatch(ZZZ, "FS.CITE") Then
+                    If Regex.IsMatch(sCode, "FS.CITE") Then
 
-                        If Regex.IsMatch(ZZZ, "<MedCite") Then 'earlier version
+                        If Regex.IsMatch(sCode, "<MedCite") Then 'earlier version
                             ' Text before the first <MedCite is dropped; the field is rebuilt from
                             ' the fixed header plus each entry in the original order.
-                            ZZZ = Regex.Match(ZZZ, "(<MedCite.*</MedCite>)").Groups(1).Value ' if medcite is absent just skip
+                            sCode = Regex.Match(sCode, "(<MedCite.*</MedCite>)").Groups(1).Value ' if medcite is absent just skip
                             ' Split removes the <MedCite marker and leaves an empty first piece,
                             ' which the loop skips before putting the marker back.
-                            a = Regex.Split(ZZZ, "<MedCite")
+                            a = Regex.Split(sCode, "<MedCite")
                             For Each sCite In a
                                 If sCite <> "" Then
                                     sCite = "<MedCite" & sCite
@@ -476,25 +476,25 @@ Partial Public Class CiteManager
 
             Dim bFound As Boolean
             Dim sField As Word.Field
-            Dim ZZZ, sPMID, sCite, sFSCite As String
+            Dim sCode, sPMID, sCite, sFSCite As String
             Dim a() As String
             sCite = CStr(sDB(nIndex))
             sPMID = Regex.Match(sCite, "<PMID>(.*)</PMID>").Groups(1).Value()
-            ZZZ = ""
+            sCode = ""
 
             If doc.Fields.Count = 0 Then Exit Sub
             For Each sField In doc.Fields
                 If Not IsNothing(sField.Code.Text) Then
                     bFound = False
                     sFSCite = " ADDIN " + "FS.CITE <FSCite>"
-                    ZZZ = sField.Code.Text
+                    sCode = sField.Code.Text
 
 
-                    If Regex.IsMatch(ZZZ, "FS.CITE") Then
+                    If Regex.IsMatch(sCode, "FS.CITE") Then
 
-                        If Regex.IsMatch(ZZZ, "<MedCite") Then 'earlier version
-                            ZZZ = Regex.Match(ZZZ, "(<MedCite.*</MedCite>)").Groups(1).Value ' if medcite is absent just skip
-                            a = Regex.Split(ZZZ, "<MedCite")
+                        If Regex.IsMatch(sCode, "<MedCite") Then 'earlier version
+                            sCode = Regex.Match(sCode, "(<MedCite.*</MedCite>)").Groups(1).Value ' if medcite is absent just skip
+                            a = Regex.Split(sCode, "<MedCite")
                             For Each sCite In a
                                 If sCite <> "" Then
                                     sCite = "<MedCite" & sCite
