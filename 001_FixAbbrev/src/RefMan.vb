@@ -31,7 +31,7 @@ Public Class RefMan
         UpdateRefMan(sRef)
     End Sub
 
-    Public Sub sShowPDF(ByVal sPDF As String, ByVal sName As String, Optional ByVal bHistory As Boolean = False)
+    Public Sub ShowPDF(ByVal sPDF As String, ByVal sName As String, Optional ByVal bHistory As Boolean = False)
         Try
 
 
@@ -320,7 +320,7 @@ Public Class RefMan
             If nHistoryPointer <= 0 Then Exit Sub
             nHistoryPointer = nHistoryPointer - 1
             ' History is passed as True so revisiting an entry does not add it again.
-            sShowPDF(arrayHistory.Item(nHistoryPointer), "", True)
+            ShowPDF(arrayHistory.Item(nHistoryPointer), "", True)
         Catch ex As Exception
 
         End Try
@@ -331,7 +331,7 @@ Public Class RefMan
         Try
             If nHistoryPointer >= arrayHistory.Count - 1 Then Exit Sub
             nHistoryPointer = nHistoryPointer + 1
-            sShowPDF(arrayHistory.Item(nHistoryPointer), "", True)
+            ShowPDF(arrayHistory.Item(nHistoryPointer), "", True)
         Catch ex As Exception
 
         End Try

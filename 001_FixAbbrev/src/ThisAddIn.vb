@@ -79,7 +79,7 @@ Public NotInheritable Class ThisAddIn
     ''' </summary>
     Public Sub ShowPDF(ByRef sPDF As String, Optional ByVal sName As String = "")
         Globals.ThisAddIn.TaskPaneRefMan.Visible = True
-        tpcRefMan.sShowPDF(sPDF, sName, False)
+        tpcRefMan.ShowPDF(sPDF, sName, False)
 
     End Sub
  
