@@ -1,4 +1,4 @@
-' J2 panes and ribbon, J3 activity log: behind the expiry check, through the add-in's own code.
+' Panes and ribbon, and the activity log: behind the expiry check, through the add-in's own code.
 Public Class RibbonTests
 
     <Fact>

@@ -1,4 +1,4 @@
-' J1: the host starts the add-in; the expiry check stays in force.
+' The host starts the add-in; the expiry check stays in force.
 Public Class StartTests
 
     <Fact>
