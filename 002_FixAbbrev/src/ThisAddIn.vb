@@ -83,8 +83,7 @@ Public NotInheritable Class ThisAddIn
      Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Tools.Office.ProgrammingModel.dll", "9.0.0.0")> _
     Private Sub InitializeCachedData()
         ' With no DataHost there is no cached data to fill, so nothing happens.
-        If (Me.DataHost Is Nothing) Then
-        Else
+        If Me.DataHost IsNot Nothing Then
             If Me.DataHost.IsCacheInitialized Then
                 Me.DataHost.FillCachedData(Me)
             End If
